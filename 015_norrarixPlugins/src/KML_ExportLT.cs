@@ -1,0 +1,188 @@
+using System;
+using System.Collections.Generic;
+using System.Xml.Linq;
+using norrarix.Interfaces;
+
+
+namespace norrarix.Plugins
+{
+    public class KML_ExportLT : IWCExport
+    {
+        private IHost objHost;
+        public string Author
+        {
+            get
+            {
+                // Get Author --------------------------------------------
+                return "garranix soft";
+            }
+        }
+
+
+        public string Description
+        {
+            get
+            {
+                // Get Description ---------------------------------------
+                return "Exports WGS84 geodetic coordinates to a kml Google Earth file";
+            }
+        }
+
+        public string TargetName
+        {
+            get
+            {
+                // Get TargetName ----------------------------------------
+                return "Google Earth";
+            }
+        }
+
+        public string Version
+        {
+            get
+            {
+                // Get Version -------------------------------------------
+                return  "1.0";
+            }
+        }
+
+        public event IWCExport.ErrorOccuredEventHandler ErrorOccured;
+
+        public event IWCExport.MessageEventHandler Message;
+
+        public void Initialize(IHost Host)
+        {
+            // Initialize --------------------------------------------
+            objHost = Host;
+        }
+
+        public void Export(System.Collections.Generic.List<norrarix.Interfaces.ISimWorldCord> Points)
+        {
+            // Export ------------------------------------------------
+
+            if (Points == null)
+            {
+                if (ErrorOccured == null)
+                    return;
+                this.ErrorOccured("Point list does not exist");
+                return;
+            }
+
+            if (Points.Count == 0)
+            {
+                if (ErrorOccured == null)
+                    return;
+                ErrorOccured("Point list is empty ");
+                return;
+            }
+
+            System.Windows.Forms.SaveFileDialog objSFD = new System.Windows.Forms.SaveFileDialog();
+
+            objSFD.Filter = "Google Earth KML (*.kml)|*.kml";
+            objSFD.AddExtension = true;
+
+            string filename = string.Empty;
+
+            if (objSFD.ShowDialog() == System.Windows.Forms.DialogResult.OK) filename = objSFD.FileName; else return;
+
+            XDocument xDoc = new XDocument();
+            XDeclaration xDec = new XDeclaration("1.0", "UTF-8", "yes");
+            xDoc.Declaration = xDec;
+
+            XElement mKML = new XElement(XName.Get("kml", "http://www.opengis.net/kml/2.2"));
+
+            mKML.Add(new XAttribute(XName.Get("xmlns", ""), "http://www.opengis.net/kml/2.2"));
+            mKML.Add(new XAttribute(XName.Get("gx", "http://www.w3.org/2000/xmlns/"), "http://www.google.com/kml/ext/2.2"));
+            mKML.Add(new XAttribute(XName.Get("kml", "http://www.w3.org/2000/xmlns/"), "http://www.opengis.net/kml/2.2"));
+            mKML.Add(new XAttribute(XName.Get("atom", "http://www.w3.org/2000/xmlns/"), "http://www.w3.org/2005/Atom"));
+
+            mKML.Add(getDocument(Points, filename));
+
+            
+            xDoc.Add(mKML);
+            xDoc.Save(filename);           
+
+            if (Message == null)
+                return;
+            Message("Successfully saved to " + filename);
+
+        }
+
+
+        private XElement getDocument(List<ISimWorldCord> PL, string filename)
+        {
+            XElement mDocument = new XElement(XName.Get("Document", ""));
+            XElement aNode = null;
+
+            mDocument.Add(new XElement(XName.Get("name", ""), filename)); // Document / name
+            mDocument.Add(new XElement(XName.Get("open", ""), "1")); // Document / open
+            mDocument.Add(new XElement(XName.Get("visibility", ""), "1")); // Document / visibility
+
+            mDocument.Add(getFolders(PL));
+
+            aNode = mDocument;
+            return aNode;
+        }
+
+        private XElement getFolders(List<ISimWorldCord> PL)
+        {
+            XElement aNode = null;
+
+            XElement mFolder = new XElement(XName.Get("Folder", ""));
+
+            mFolder.Add(new XElement(XName.Get("name", ""), "Points")); 
+            mFolder.Add(new XElement(XName.Get("open", ""), "1"));
+            mFolder.Add(new XElement(XName.Get("visibility", ""), "1"));
+            mFolder.Add(new XElement(XName.Get("description", ""), "Created by 'KML_ExportLT' plugin"));
+
+            mFolder.Add(getPointElements(PL));
+       
+            aNode = mFolder;
+            return aNode;
+        }
+
+
+        private List<XElement> getPointElements(List<ISimWorldCord> PL)
+        {
+            List<XElement> aNode = new List<XElement>();
+
+            int mLoopTo = PL.Count - 1;
+            for (int i = 0; i <= mLoopTo; i++)
+                aNode.Add(getSinglePointElement(PL[i]));
+            return aNode;
+        }
+
+        private XElement getSinglePointElement(ISimWorldCord P)
+        {
+            XElement aNode = null;
+            XElement mPlacemark = new XElement(XName.Get("Placemark", "")); // Document / Folder / Placemark
+
+            mPlacemark.Add(new XElement(XName.Get("name", ""), P.Code));
+            mPlacemark.Add(new XElement(XName.Get("description", ""), P.Description));
+
+            XElement mPoint = new XElement(XName.Get("Point", ""));
+            if (P.Code != null)
+                mPoint.Add(new XAttribute(XName.Get("id", ""), P.Code)); // Document / Folder /  Placemark / Point
+
+            mPoint.Add(new XElement(XName.Get("extrude", ""), "0"));
+            mPoint.Add(new XElement(XName.Get("altitudeMode", ""), "clampToGround"));
+            mPoint.Add(new XElement(XName.Get("coordinates", ""), P.LongitudeDecimal.ToString() + ", " + P.LatitudeDecimal.ToString() + ", " + P.Height.ToString()));
+
+            mPlacemark.Add(mPoint);
+
+            aNode = mPlacemark;
+            return aNode;
+
+
+
+        }
+
+
+
+
+
+    }
+
+
+
+}
