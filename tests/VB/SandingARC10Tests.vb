@@ -1,0 +1,38 @@
+Imports System.IO
+Imports norrarix.Example
+Imports norrarix.Measurements.Plugin
+Imports norrarix.Measurements.SimTrans
+Imports Xunit
+
+Public Class SandingARC10Tests
+    Private Const G As Double = Math.PI / 200
+    Private ReadOnly Errors As New List(Of String)
+
+    Private Function Convert(file As String) As ISimFJ
+        Dim converter = CType(Program.Load("SandingARC10_Raw"), ITotalStationPlugin)
+        AddHandler converter.ErrorOccuredInFile, AddressOf Errors.Add
+        Return converter.Convert(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", file))
+    End Function
+
+    <Fact>
+    Public Sub ReadsStationsAndMeasurements()
+        Dim fj = Convert("arc10.txt")
+        Assert.Equal(2, fj.KnownPoints.Count)
+        Assert.Equal("ST2", fj.KnownPoints(1).Code)
+        Assert.Equal("Station", fj.KnownPoints(1).Description)
+        Assert.Equal(1050.0, fj.KnownPoints(1).X)
+        Assert.Equal(0.0, fj.KnownPoints(1).Z)
+        Assert.Equal(2, fj.Setups.Count)
+        Assert.Equal("Setup:2", fj.Setups(1).Name)
+        Assert.Equal("ST2", fj.Setups(1).StationCode)
+        Assert.Equal(1.45, fj.Setups(1).InstrumentHeight_InMeters)
+        Dim p1 = fj.Setups(0).Measurements(0)
+        Assert.Equal("Corner", p1.Description)
+        Assert.Equal(100 * G, p1.HA_InRad, 9)
+        Assert.Equal(95.5 * G, p1.VA_InRad, 9)
+        Assert.Equal(45.123, p1.SD_InMeters, 9)
+        Assert.Equal(1.6, p1.TH_InMeters, 9)
+        Assert.Equal(250.5 * G, fj.Setups(0).Measurements(1).HA_InRad, 9)
+        Assert.Empty(Errors)
+    End Sub
+End Class
