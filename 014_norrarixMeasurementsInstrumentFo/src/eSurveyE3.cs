@@ -160,12 +160,15 @@ namespace norrarix.Measurements.InstrumentFormats
                 tmparr = ncontent.Split('\r');
                 for (int i = 0; i <= tmparr.Length - 1; i++)
                 {
-                    iline = i;
+                    iline = i + 1;
                     Debug.WriteLine(i + " ----->" + tmparr[i].Trim());
                     if (tmparr[i].Trim() == "") continue;
                     linevalues = tmparr[i].Split(',');
                     switch (linevalues[0].Trim())
                     {
+                        case "CO":
+                            ReadCO(linevalues[1].Trim());
+                            break;
                         case "C":
                             if (cSetup != null) { objSimFj.Setups.Add(cSetup); cSetup = null; }
                             cSetup = new SimTrans.SimSetup();

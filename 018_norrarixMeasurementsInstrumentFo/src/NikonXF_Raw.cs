@@ -158,6 +158,9 @@ namespace norrarix.Measurements.InstrumentFormats
                         case "--":
                         case "JB":
                             break;
+                        case "CO":
+                            ReadCO(cs[1].Trim());
+                            break;
                         case "SP":
                             ISimPoint sp = readSP(cs);
                             fj.KnownPoints.Add(sp);

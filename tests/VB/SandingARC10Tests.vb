@@ -4,19 +4,25 @@ Imports norrarix.Measurements.Plugin
 Imports norrarix.Measurements.SimTrans
 Imports Xunit
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class SandingARC10Tests
     Private Const G As Double = Math.PI / 200
     Private ReadOnly Errors As New List(Of String)
 
-    Private Function Convert(file As String) As ISimFJ
+    Private Function Convert(path As String) As ISimFJ
         Dim converter = CType(Program.Load("SandingARC10_Raw"), ITotalStationPlugin)
         AddHandler converter.ErrorOccuredInFile, AddressOf Errors.Add
-        Return converter.Convert(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", file))
+        Return converter.Convert(path)
+    End Function
+
+    Friend Shared Function DataPath(file As String) As String
+        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", file)
     End Function
 
     <Fact>
     Public Sub ReadsStationsAndMeasurements()
-        Dim fj = Convert("arc10.txt")
+        Dim fj = Convert(DataPath("arc10.txt"))
         Assert.Equal(2, fj.KnownPoints.Count)
         Assert.Equal("ST2", fj.KnownPoints(1).Code)
         Assert.Equal("Station", fj.KnownPoints(1).Description)
@@ -34,5 +40,24 @@ Public Class SandingARC10Tests
         Assert.Equal(1.6, p1.TH_InMeters, 9)
         Assert.Equal(250.5 * G, fj.Setups(0).Measurements(1).HA_InRad, 9)
         Assert.Empty(Errors)
+    End Sub
+
+    <Fact>
+    Public Sub MissingFileGivesAnEmptyResult()
+        Dim fj = Convert(DataPath("missing.txt"))
+        Assert.Empty(fj.Setups)
+        Assert.Empty(fj.KnownPoints)
+        Assert.Empty(Errors)
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableLineIsReportedAndWhatCameBeforeIsKept()
+        Dim lines = File.ReadAllLines(DataPath("arc10.txt")).ToList()
+        lines.Insert(6, "SS ,P3,Bad,1.600,x,95.0000,,,40.000")
+        Dim bad = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".txt")
+        File.WriteAllText(bad, String.Join(vbCrLf, lines) & vbCrLf)
+        Dim fj = Convert(bad)
+        Assert.Equal({"Error occured in Line: 7"}, Errors)
+        Assert.Equal({"P1"}, fj.Setups.Single().Measurements.Select(Function(m) m.Code))
     End Sub
 End Class

@@ -158,7 +158,7 @@ namespace norrarix.Measurements.InstrumentFormats
             ISimSetup setup = null;
             ISimPoint point;
             int count = 0;
-            int ii = 0;
+            int i = 0;
             file = string.Empty;
             file = null;
             char[] splitter = { ' ' };
@@ -166,9 +166,8 @@ namespace norrarix.Measurements.InstrumentFormats
 
             try
             {
-                for (int i = 0; i <= Enumerable.Count(data) - 1; i++)
+                for (i = 0; i <= Enumerable.Count(data) - 1; i++)
                 {
-                    ii = i + 1;
                     if (data[i].Trim().StartsWith("SYSTEM", StringComparison.Ordinal))
                         mName = data[i].Trim().Substring(7).Trim();
                     if (data[i].Trim() == "UNITS")
@@ -257,7 +256,7 @@ namespace norrarix.Measurements.InstrumentFormats
             }
             catch (Exception)
             {
-                ErrorOccuredInFile?.Invoke("Error in line: " + ii.ToString());
+                ErrorOccuredInFile?.Invoke("Error in line: " + (i + 1).ToString());
             }
             if (setup != null)
             {
