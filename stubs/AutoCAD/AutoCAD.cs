@@ -17,7 +17,7 @@ namespace AutoCAD
     {
         public AcadApplication()
         {
-            ActiveDocument = new AcadDocument(Environment.GetEnvironmentVariable("ACAD_DRAWING"));
+            ActiveDocument = new AcadDocument();
             norrarix.Plugins.Interaction.Register("AutoCAD.Application", this);
         }
 
@@ -28,11 +28,8 @@ namespace AutoCAD
 
     public class AcadDocument
     {
-        private readonly string mDrawing;
-
-        public AcadDocument(string drawing)
+        public AcadDocument()
         {
-            mDrawing = drawing;
             SelectionSets = new AcadSelectionSets(this);
         }
 
@@ -40,7 +37,7 @@ namespace AutoCAD
 
         internal IEnumerable<AcadEntity> ReadEntities()
         {
-            foreach (var line in File.ReadAllLines(mDrawing))
+            foreach (var line in File.ReadAllLines(Environment.GetEnvironmentVariable("ACAD_DRAWING")))
             {
                 var fields = line.Split(',');
                 if (line.Trim() == "") continue;

@@ -1,0 +1,50 @@
+Imports norrarix.Measurements.SimTrans
+Imports norrarix.Tools
+Imports Xunit
+
+Public Class BrideZoTests
+    Private ReadOnly Messages As New List(Of String)
+
+    Private Function NewBridge(ParamArray cells As String()) As BrideZo
+        Dim bridge As New BrideZo("Points")
+        AddHandler bridge.XLMessage, Sub(title, details, success) Messages.Add(title & "|" & success)
+        For Each cell In cells
+            Dim parts = cell.Split(" "c)
+            bridge.DataCells.Cells.Add(New CYROVIKCell(parts(0), parts(1)) With {
+                .ValueType = If(parts(2) = "s", ExcelDataSchemaType.OfString, ExcelDataSchemaType.OfNumber), .NumberFormat = "0.000"})
+        Next
+        Return bridge
+    End Function
+
+    <Fact>
+    Public Sub SendsAndCollectsRecordsThroughTheRunningExcel()
+        ' Where no Excel runs, attaching fails.
+        Dim attached = NewBridge("A Code s")
+        Assert.False(attached.ConnectToExisting())
+        Assert.Equal({"Αποτυχία σύνδεσης|False"}, Messages)
+
+        Dim points As New List(Of ISimPoint) From {
+            New SimPoint With {.Code = "P1", .X = 1000.5, .Y = 2000.25},
+            New SimPoint With {.Code = "P2", .X = 1010, .Y = 2010.125}}
+        Dim bridge = NewBridge("A Code s", "B X n", "C Y n")
+        bridge.TitleCells.Captions.Add(New CYROVIKCaption("A", "Code"))
+        bridge.TitleCells.Captions.Add(New CYROVIKCaption("B", "Easting"))
+        Assert.True(bridge.ConnectToNew())
+        Assert.True(bridge.SetHeaders(1))
+        Assert.True(bridge.Send(points, 2))
+
+        Dim back = bridge.Collect(Of SimPoint)(2, True, 5)
+        Assert.Equal({"P1", "P2"}, back.Select(Function(p) p.Code))
+        Assert.Equal({1000.5, 1010.0}, back.Select(Function(p) p.X))
+        Assert.Equal(2010.125, back(1).Y)
+        ' Without breakOnBlank the blank rows up to NumberOfLines + 1 come back as records.
+        Assert.Equal(4, bridge.Collect(Of SimPoint)(2, False, 3).Count)
+
+        ' A second bridge attaches to the same Excel and reads the title row.
+        attached = NewBridge("A Code s", "B Description s")
+        Assert.True(attached.ConnectToExisting())
+        Dim titles = attached.Collect(Of SimPoint)(1, True, 0).Single()
+        Assert.Equal({"Code", "Easting"}, {titles.Code, titles.Description})
+        Assert.Single(Messages)
+    End Sub
+End Class
