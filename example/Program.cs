@@ -129,7 +129,9 @@ namespace norrarix.Example
                         var box = new RBNumericTextBox { Dock = DockStyle.Top };
                         var form = new Form { Text = "RBNumericTextBox" };
                         form.Controls.Add(box);
-                        form.Controls.Add(new Button { Text = "OK", Dock = DockStyle.Bottom });
+                        var ok = new Button { Text = "OK", Dock = DockStyle.Bottom };
+                        ok.Click += (s, e) => form.Close();
+                        form.Controls.Add(ok);
                         form.FormClosed += (s, e) => Console.WriteLine("NumericValue = " + box.NumericValue);
                         Application.Run(form);
                         return 0;
