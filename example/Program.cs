@@ -70,6 +70,11 @@ namespace norrarix.Example
         {
             var type = FindPlugins().FirstOrDefault(t => t.Name == className || t.FullName == className);
             if (type == null) throw new ArgumentException("No plug-in class " + className);
+            return Make(type);
+        }
+
+        private static object Make(Type type)
+        {
             var plugin = Activator.CreateInstance(type);
             if (plugin is ITotalStationPlugin converter)
             {
@@ -153,7 +158,7 @@ namespace norrarix.Example
 
         private static void Describe(Type type)
         {
-            var plugin = Activator.CreateInstance(type);
+            var plugin = Make(type);
             Console.WriteLine();
             Console.WriteLine(type.Name);
             if (plugin is ITotalStationPlugin c)

@@ -60,6 +60,7 @@ Namespace Excel
     Public Class Worksheet
         Public Property Name As String
         Friend ReadOnly Cells As New Dictionary(Of String, Range)(StringComparer.OrdinalIgnoreCase)
+        Friend ReadOnly Columns As New Dictionary(Of String, Column)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>
         ''' One cell, by its address such as "B7".
@@ -82,7 +83,11 @@ Namespace Excel
         Public ReadOnly Property EntireColumn As Column
 
         Friend Sub New(sheet As Worksheet, address As String)
-            EntireColumn = New Column(sheet, address.TrimEnd("0123456789".ToCharArray()))
+            Dim letters = address.TrimEnd("0123456789".ToCharArray())
+            If Not sheet.Columns.TryGetValue(letters, EntireColumn) Then
+                EntireColumn = New Column(sheet, letters)
+                sheet.Columns(letters) = EntireColumn
+            End If
         End Sub
     End Class
 

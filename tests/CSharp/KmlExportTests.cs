@@ -34,7 +34,7 @@ namespace norrarix.Tests
             {
                 foreach (var dialog in Application.OpenForms.Cast<Form>().ToList())
                 {
-                    var controls = All(dialog).ToList();
+                    var controls = ImporterTests.All(dialog).ToList();
                     controls.OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
                     controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "Save").PerformClick();
                 }
@@ -63,11 +63,6 @@ namespace norrarix.Tests
             exporter.Export(new List<ISimWorldCord>());
             Assert.Equal(new[] { "Point list does not exist", "Point list is empty " }, errors);
             Assert.Empty(messages);
-        }
-
-        private static IEnumerable<Control> All(Control parent)
-        {
-            return parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(All(c)));
         }
     }
 }
