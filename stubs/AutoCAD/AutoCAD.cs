@@ -39,8 +39,8 @@ namespace AutoCAD
         {
             foreach (var line in File.ReadAllLines(Environment.GetEnvironmentVariable("ACAD_DRAWING")))
             {
-                var fields = line.Split(',');
                 if (line.Trim() == "") continue;
+                var fields = line.Split(',');
                 var xyz = fields.Skip(1).Take(3).Select(f => double.Parse(f, CultureInfo.InvariantCulture)).ToArray();
                 var atts = fields.Skip(4).Select(f => f.Split('='))
                     .Select(f => (object)new AcadAttribute { TagString = f[0].Trim(), TextString = f[1].Trim() }).ToArray();

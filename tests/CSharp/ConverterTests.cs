@@ -5,7 +5,6 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using norrarix.Example;
-using norrarix.Measurements.InstrumentFormats;
 using norrarix.Measurements.Plugin;
 using norrarix.Measurements.SimTrans;
 using Xunit;
@@ -257,19 +256,12 @@ namespace norrarix.Tests
         public void UnreadableLineIsShownInAMessageBox(string className, string sample, int at, string bad, string error)
         {
             var shown = new List<string>();
-            var timer = new Timer { Interval = 200 };
-            timer.Tick += (s, e) =>
+            var fj = Dialogs.Answering(form =>
             {
-                foreach (var form in Application.OpenForms.Cast<Form>().ToList())
-                {
-                    shown.AddRange(form.GetType().GetFields(BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public)
-                        .Where(f => f.FieldType == typeof(string)).Select(f => (string)f.GetValue(form)));
-                    form.Close();
-                }
-            };
-            timer.Start();
-            var fj = Convert(className, WithBadLine(sample, at, bad));
-            timer.Stop();
+                shown.AddRange(form.GetType().GetFields(BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public)
+                    .Where(f => f.FieldType == typeof(string)).Select(f => (string)f.GetValue(form)));
+                form.Close();
+            }, () => Convert(className, WithBadLine(sample, at, bad)));
             Assert.Contains(error, shown);
             Assert.Single(fj.Setups.Single().Measurements);
         }

@@ -19,31 +19,13 @@ namespace norrarix.Tests
             var importer = (IPFImport)Program.Load(className);
             importer.ErrorOccured += errors.Add;
             var replies = new Queue<string>(answers);
-            var timer = new Timer { Interval = 200 };
-            timer.Tick += (s, e) =>
+            var points = Dialogs.Answering(form =>
             {
-                foreach (var form in Application.OpenForms.Cast<Form>().ToList())
-                {
-                    var box = All(form).OfType<TextBox>().First();
-                    box.Text = replies.Dequeue();
-                    All(form).OfType<Button>().First(b => b.DialogResult == DialogResult.OK || b.Text == "OK").PerformClick();
-                }
-            };
-            timer.Start();
-            try
-            {
-                return importer.Import();
-            }
-            finally
-            {
-                timer.Stop();
-                Assert.Empty(replies);
-            }
-        }
-
-        public static IEnumerable<Control> All(Control parent)
-        {
-            return parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(All(c)));
+                Dialogs.All(form).OfType<TextBox>().First().Text = replies.Dequeue();
+                Dialogs.All(form).OfType<Button>().First(b => b.DialogResult == DialogResult.OK || b.Text == "OK").PerformClick();
+            }, importer.Import);
+            Assert.Empty(replies);
+            return points;
         }
 
         [Fact]

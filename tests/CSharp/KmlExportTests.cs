@@ -29,23 +29,21 @@ namespace norrarix.Tests
         public void ExportWritesAPlacemarkPerPoint()
         {
             var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".kml");
-            var timer = new Timer { Interval = 300 };
-            timer.Tick += (s, e) =>
+            var exporter = NewExporter();
+            Dialogs.Answering(dialog =>
             {
-                foreach (var dialog in Application.OpenForms.Cast<Form>().ToList())
+                var controls = Dialogs.All(dialog).ToList();
+                controls.OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "Save").PerformClick();
+            }, () =>
+            {
+                exporter.Export(new List<ISimWorldCord>
                 {
-                    var controls = ImporterTests.All(dialog).ToList();
-                    controls.OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
-                    controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "Save").PerformClick();
-                }
-            };
-            timer.Start();
-            NewExporter().Export(new List<ISimWorldCord>
-            {
-                new SimWorldCord("A", 37.5, 23.25, 100.5, "Mast"),
-                new SimWorldCord("B", 38, 24, 0, "IP")
+                    new SimWorldCord("A", 37.5, 23.25, 100.5, "Mast"),
+                    new SimWorldCord("B", 38, 24, 0, "IP")
+                });
+                return true;
             });
-            timer.Stop();
 
             Assert.Equal(new[] { "Successfully saved to " + file }, messages);
             var marks = XDocument.Load(file).Descendants("Placemark").ToList();
