@@ -30,7 +30,7 @@ namespace norrarix.Measurements.InstrumentFormats
         private string mName;
         private string msn;
         private AngleType mAngles;
-        private LenghtType mLengths;
+        private LenghtType mLengths = LenghtType.Meters;
 
         public event Plugin.ITotalStationPlugin.ErrorOccuredInFileEventHandler ErrorOccuredInFile;
         public event Plugin.ITotalStationPlugin.MessageEventHandler Message;
@@ -176,7 +176,7 @@ namespace norrarix.Measurements.InstrumentFormats
                             Debug.WriteLine("New Setup");
                             cSetup.Name = "Setup:" + stationID;
                             cSetup.StationCode = linevalues[1].Trim();
-                            cSetup.InstrumentHeight_InMeters = Conversions.ToDouble(linevalues[5].Trim());
+                            cSetup.InstrumentHeight_InMeters = getLength(linevalues[5].Trim());
                             SimTrans.SimPoint nsta = new SimTrans.SimPoint();
                             nsta.Y = Conversions.ToDouble(linevalues[2].Trim());
                             nsta.X = Conversions.ToDouble(linevalues[3].Trim());
@@ -192,8 +192,8 @@ namespace norrarix.Measurements.InstrumentFormats
                             nmeas.Code = linevalues[1].Trim();
                             nmeas.HA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(linevalues[2]) / 6480));
                             nmeas.VA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(linevalues[3]) / 6480));
-                            nmeas.TH_InMeters = Conversions.ToDouble(linevalues[4]);
-                            nmeas.SD_InMeters = Conversions.ToDouble(linevalues[6]);
+                            nmeas.TH_InMeters = getLength(linevalues[4]);
+                            nmeas.SD_InMeters = getLength(linevalues[6]);
                             cSetup.Measurements.Add(nmeas);
                             nmeas = null;
                             break;
@@ -242,7 +242,7 @@ namespace norrarix.Measurements.InstrumentFormats
                     Deg = Math.Floor(n1);
                     if (Deg > n1) Deg -= 1;
                     n1 -= Deg;
-                    n1 *= 100;
+                    n1 = Math.Round(n1 * 100, 8);
                     Min = Math.Floor(n1);
                     if (Min > n1) Min -= 1;
                     n1 -= Min;

@@ -192,7 +192,7 @@ namespace norrarix.Measurements.InstrumentFormats
                         case "LS":
                             IHt = value(cs[1]);
                             SHt = value(cs[2]);
-                            setup.InstrumentHeight_InMeters = IHt;
+                            setup.InstrumentHeight_InMeters = getLength(IHt.ToString());
                             break;
                         case "OB":
                             ISimMeasurement measurement = new SimMeasurement();
@@ -274,7 +274,7 @@ namespace norrarix.Measurements.InstrumentFormats
                     if ((deg > dou))
                         deg -= 1;
                     dou -= deg;
-                    dou *= 100;
+                    dou = Math.Round(dou * 100, 8);
                     double min = Math.Floor(dou);
                     if ((min > dou))
                         min -= 1;

@@ -305,7 +305,7 @@ namespace norrarix.Measurements.InstrumentFormats {
                 case AngleType.Degrees:
                     double val = Conversions.ToDouble(str);
                     double d = Math.Floor(val);
-                    if (d > val) d--; val -= d; val *= 100;
+                    if (d > val) d--; val -= d; val = Math.Round(val * 100, 8);
                     double m = Math.Floor(val);
                     if (m > val) m--; val -= m; val *= 100;
                     double s = val;

@@ -37,7 +37,7 @@ Public Class SandingARC10_Raw
     Dim mName As String
     Dim msn As String
     Dim mAngles As AngleType
-    Dim mLengths As LenghtType
+    Dim mLengths As LenghtType = LenghtType.Meters
     Private Enum AngleType
         Grads
         Degrees
@@ -120,8 +120,7 @@ Public Class SandingARC10_Raw
                 mName = col(1).Trim
                 Exit Sub
             Case "UNITS"
-                ' An unrecognised unit letter keeps the previous setting, which starts as
-                ' Feet, the enum's zero value.
+                ' An unrecognised unit letter keeps the previous setting, which starts as Meters.
                 Select Case col(1).Trim
                     Case "M"
                         mLengths = LenghtType.Meters
@@ -209,12 +208,12 @@ Public Class SandingARC10_Raw
                         End If
                         sim.Name = "Setup:" + counter.ToString
                         sim.StationCode = Trim((s(0)))
-                        sim.InstrumentHeight_InMeters = Trim(s(2))
+                        sim.InstrumentHeight_InMeters = getLength(Trim(s(2)))
                     Case "BKB"
                         bg = New SimMeasurement
                         bg.Code = Trim((s(0)))
                         bg.Description = Trim(s(1))
-                        bg.TH_InMeters = Trim(s(2))
+                        bg.TH_InMeters = getLength(Trim(s(2)))
                         bg.HA_InRad = getRad(Trim(s(3)))
                         ' A BKB or SS record before any ST has no setup to join, so it throws
                         ' and stops the import.
@@ -223,11 +222,11 @@ Public Class SandingARC10_Raw
                     Case "SS"
                         bg = New SimMeasurement
                         bg.Code = Trim(s(0))
-                        bg.TH_InMeters = Trim(s(2))
-                        If s(3).Trim <> "" Then
-                            bg.SD_InMeters = Trim(s(7))
+                        bg.TH_InMeters = getLength(Trim(s(2)))
+                        If s(7).Trim <> "" Then
+                            bg.SD_InMeters = getLength(Trim(s(7)))
                         Else
-                            ' When field 3 is blank, -999 is stored in place of a distance.
+                            ' When field 7 is blank, -999 is stored in place of a distance.
                             bg.SD_InMeters = -999.0#
                         End If
                         bg.HA_InRad = getRad(Trim(s(3)))

@@ -17,6 +17,8 @@ namespace norrarix.Tests
     {
         private const double G = Math.PI / 200;
         private const double D = Math.PI / 180;
+        private const double Ft = 0.3048;
+        private const double USFt = 0.3048006096;
         private readonly List<string> errors = new List<string>();
 
         public static string DataPath(string file)
@@ -136,10 +138,12 @@ namespace norrarix.Tests
             Assert.Equal(2, fj.Setups.Count);
             S(fj.Setups[0], "ST1", 1.55, "P1");
             M(fj.Setups[0].Measurements[0], "P1", Math.PI / 2, 1440 * Math.PI / 3200, 45.123, 1.6);
-            S(fj.Setups[1], "ST2", 1.45, "ST1");
+            S(fj.Setups[1], "ST2", 1.45 * Ft, "ST1");
+            M(fj.Setups[1].Measurements[0], "ST1", 95.5 * D, 90 * D, 50 * Ft, 1.5 * Ft);
             Assert.Equal(3, fj.KnownPoints.Count);
             P(fj.KnownPoints[0], "ST1", 1000, 2000, 100);
             P(fj.KnownPoints[1], "P1", 1040, 2010, 101);
+            P(fj.KnownPoints[2], "ST2", 1050, 2000, 101);
         }
 
         [Fact]
@@ -178,9 +182,9 @@ namespace norrarix.Tests
             S(fj.Setups[0], "ST1", 1.55, "P1", "P2");
             M(fj.Setups[0].Measurements[0], "P1", 90 * D, (95 + 25.0 / 60) * D, 45.123, 1.6);
             Assert.Equal("Corner", fj.Setups[0].Measurements[0].Description);
-            M(fj.Setups[0].Measurements[1], "P2", 250.25 * D, 101.25 * D, 60.5, 1.6);
-            S(fj.Setups[1], "ST2", 1.45, "ST1");
-            M(fj.Setups[1].Measurements[0], "ST1", 0, (104 + 25.0 / 60) * D, 45.12, 1.5);
+            M(fj.Setups[0].Measurements[1], "P2", (200 + 10.0 / 60) * D, 101.25 * D, 60.5, 1.6);
+            S(fj.Setups[1], "ST2", 1.45 * USFt, "ST1");
+            M(fj.Setups[1].Measurements[0], "ST1", 0, (104 + 25.0 / 60) * D, 45.12 * USFt, 1.5 * USFt);
             P(fj.KnownPoints.Single(), "ST1", 1000, 2000, 100);
         }
 
@@ -194,6 +198,7 @@ namespace norrarix.Tests
             M(fj.Setups[0].Measurements[1], "ST2", 0, 100 * G, 50, 1.5);
             S(fj.Setups[1], "ST2", 1.45, "P2");
             Assert.Equal(-999, fj.Setups[1].Measurements[0].SD_InMeters);
+            Assert.Equal(95.5 * D, fj.Setups[1].Measurements[0].HA_InRad, 9);
             Assert.Equal(2, fj.KnownPoints.Count);
             P(fj.KnownPoints[1], "ST2", 1050, 2000, 0);
         }

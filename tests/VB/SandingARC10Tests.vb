@@ -8,6 +8,7 @@ Imports Xunit
 
 Public Class SandingARC10Tests
     Private Const G As Double = Math.PI / 200
+    Private Const Ft As Double = 0.3048
     Private ReadOnly Errors As New List(Of String)
 
     Private Function Convert(path As String) As ISimFJ
@@ -31,7 +32,9 @@ Public Class SandingARC10Tests
         Assert.Equal(2, fj.Setups.Count)
         Assert.Equal("Setup:2", fj.Setups(1).Name)
         Assert.Equal("ST2", fj.Setups(1).StationCode)
-        Assert.Equal(1.45, fj.Setups(1).InstrumentHeight_InMeters)
+        Assert.Equal(1.45 * Ft, fj.Setups(1).InstrumentHeight_InMeters, 9)
+        Assert.Equal(50 * Ft, fj.Setups(1).Measurements(0).SD_InMeters, 9)
+        Assert.Equal(1.5 * Ft, fj.Setups(1).Measurements(0).TH_InMeters, 9)
         Dim p1 = fj.Setups(0).Measurements(0)
         Assert.Equal("Corner", p1.Description)
         Assert.Equal(100 * G, p1.HA_InRad, 9)
@@ -39,6 +42,7 @@ Public Class SandingARC10Tests
         Assert.Equal(45.123, p1.SD_InMeters, 9)
         Assert.Equal(1.6, p1.TH_InMeters, 9)
         Assert.Equal(250.5 * G, fj.Setups(0).Measurements(1).HA_InRad, 9)
+        Assert.Equal(-999.0, fj.Setups(0).Measurements(2).SD_InMeters)
         Assert.Empty(Errors)
     End Sub
 
@@ -53,11 +57,11 @@ Public Class SandingARC10Tests
     <Fact>
     Public Sub UnreadableLineIsReportedAndWhatCameBeforeIsKept()
         Dim lines = File.ReadAllLines(DataPath("arc10.txt")).ToList()
-        lines.Insert(6, "SS ,P3,Bad,1.600,x,95.0000,,,40.000")
+        lines.Insert(5, "SS ,P3,Bad,1.600,x,95.0000,,,40.000")
         Dim bad = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".txt")
         File.WriteAllText(bad, String.Join(vbCrLf, lines) & vbCrLf)
         Dim fj = Convert(bad)
-        Assert.Equal({"Error occured in Line: 7"}, Errors)
+        Assert.Equal({"Error occured in Line: 6"}, Errors)
         Assert.Equal({"P1"}, fj.Setups.Single().Measurements.Select(Function(m) m.Code))
     End Sub
 End Class
