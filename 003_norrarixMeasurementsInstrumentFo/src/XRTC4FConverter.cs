@@ -107,7 +107,7 @@ namespace norrarix.Measurements.InstrumentFormats
                 var reader = new System.IO.StreamReader(FullPathFileName);
                 var content = reader.ReadToEnd();
                 reader.Close();
-                var lines = content.Split('\r');
+                var lines = content.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
                 string[] vals;
 
                 var il = 0;

@@ -82,7 +82,7 @@ namespace norrarix.Measurements.InstrumentFormats
             ISimFJ foolish = new SimFJ();
             if (!My.MyProject.Computer.FileSystem.FileExists(FullPathFileName)) return foolish;
             string text = My.MyProject.Computer.FileSystem.ReadAllText(FullPathFileName);
-            List<string> list = text.Split('\r').ToList();
+            List<string> list = text.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r').ToList();
             ISimSetup simSetup = null;
             var num = 0;
             var flag3 = false;
@@ -155,7 +155,7 @@ namespace norrarix.Measurements.InstrumentFormats
 
         public string CutTrailingZeros(string s)
         {
-            while (Operators.CompareString(s.Substring(0, 1), "0", false) == 0) s = s.Substring(1);
+            while (s.Length > 1 && Operators.CompareString(s.Substring(0, 1), "0", false) == 0) s = s.Substring(1);
             return s;
         }
     }

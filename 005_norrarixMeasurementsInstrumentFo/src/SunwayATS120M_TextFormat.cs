@@ -79,7 +79,8 @@ namespace norrarix.Measurements.InstrumentFormats
             {
                 System.IO.StreamReader r = new System.IO.StreamReader(FullPathFileName);
                 string t = r.ReadToEnd();
-                string[] lines = t.Split('\r');
+                r.Close();
+                string[] lines = t.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
                 string[] fine;
                 int setupcounter = 0;
                 string hfg = "";

@@ -145,7 +145,7 @@ namespace norrarix.Measurements.InstrumentFormats
                     strFile = reader.ReadToEnd();
                 }
                 strList = strFile;
-                strLine = strList.Split('\r');
+                strLine = strList.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
                 try
                 {
                     var loopTo2 =  System.Linq.Enumerable.Count(strLine) - 1;

@@ -88,7 +88,7 @@ namespace norrarix.Measurements.InstrumentFormats {
             System.IO.StreamReader stream = new System.IO.StreamReader(FullPathFileName);
             string text = stream.ReadToEnd();
             stream.Close();
-            string[] rows = text.Split('\r');
+            string[] rows = text.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
 
             int idx = 0;
             int setupCount = 0;
@@ -142,7 +142,7 @@ namespace norrarix.Measurements.InstrumentFormats {
 
 						    setupCount = setupCount + 1;
 
-                            Debug.WriteLine("New Setup");
+                            Message?.Invoke("New Setup");
 
 						    setup.Name = "Setup:" + setupCount;
 
@@ -175,7 +175,7 @@ namespace norrarix.Measurements.InstrumentFormats {
 		    catch (Exception ex)
 			{
 
-				Interaction.MsgBox("Error occured in Line: " + idx, default(MsgBoxStyle), null);
+				ErrorOccuredInFile?.Invoke("Error occured in Line: " + idx);
 				if (setup != null)
 				{
 					retVal.Setups.Add(setup);
@@ -276,8 +276,9 @@ namespace norrarix.Measurements.InstrumentFormats {
         }
 
         private Tuple<string, string> GetParts(string str) {
-            string[] items = str.Split('+');
-            return new Tuple<string, string>(items[0], items[1]);
+            // The sign after the word index starts the data; a minus stays with the value.
+            string[] items = str.Split(new[] { '+', '-' }, 2);
+            return new Tuple<string, string>(items[0], (str[items[0].Length] == '-' ? "-" : "") + items[1]);
         }
 
         private string CutLeadingZeros(string str) {

@@ -109,6 +109,9 @@ namespace norrarix.Plugins
             while (true)
             {
                 input = Interaction.InputBox(strMsg, "AutoCAD block point import", "CodeTag HeightTag");
+                // InputBox gives empty text when the user cancels, which ends the import.
+                if (input == "")
+                    return PList;
                 if (input != null && input.Trim() != "" && input.Trim().Contains(" "))
                     break;
                 if (IsFirstTime)

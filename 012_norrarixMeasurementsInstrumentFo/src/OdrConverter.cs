@@ -60,7 +60,7 @@ namespace norrarix.Measurements.InstrumentFormats
             var file = new StreamReader(FullPathFileName);
 
             string s = file.ReadToEnd();
-            string[] lines = s.Split('\r');
+            string[] lines = s.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
             string[] items;
             int count = 0;
             var separators = new string[] { " " };

@@ -150,6 +150,7 @@ namespace norrarix.Measurements.InstrumentFormats
             if (!Microsoft.VisualBasic.FileIO.FileSystem.FileExists(FullPathFileName)) return objSimFj;
             StreamReader rtmp = new StreamReader(FullPathFileName);
             string ncontent = rtmp.ReadToEnd();
+            rtmp.Close();
             string[] tmparr;
             string[] linevalues;
             bool fcopy;
@@ -157,7 +158,7 @@ namespace norrarix.Measurements.InstrumentFormats
             string StationCode = "";
             try
             {
-                tmparr = ncontent.Split('\r');
+                tmparr = ncontent.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
                 for (int i = 0; i <= tmparr.Length - 1; i++)
                 {
                     iline = i + 1;
@@ -173,7 +174,7 @@ namespace norrarix.Measurements.InstrumentFormats
                             if (cSetup != null) { objSimFj.Setups.Add(cSetup); cSetup = null; }
                             cSetup = new SimTrans.SimSetup();
                             stationID += 1;
-                            Debug.WriteLine("New Setup");
+                            Message?.Invoke("New Setup");
                             cSetup.Name = "Setup:" + stationID;
                             cSetup.StationCode = linevalues[1].Trim();
                             cSetup.InstrumentHeight_InMeters = getLength(linevalues[5].Trim());
@@ -210,7 +211,7 @@ namespace norrarix.Measurements.InstrumentFormats
             }
             catch (Exception)
             {
-                Interaction.MsgBox("Error occured in Line: " + iline);
+                ErrorOccuredInFile?.Invoke("Error occured in Line: " + iline);
                 if (cSetup != null) { objSimFj.Setups.Add(cSetup); cSetup = null; }
                 return objSimFj;
             }

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Xml.Linq;
 using norrarix.Interfaces;
 
@@ -8,6 +9,7 @@ namespace norrarix.Plugins
 {
     public class KML_ExportLT : IWCExport
     {
+        private const string KmlNamespace = "http://www.opengis.net/kml/2.2";
         private IHost objHost;
         public string Author
         {
@@ -76,14 +78,15 @@ namespace norrarix.Plugins
                 return;
             }
 
-            System.Windows.Forms.SaveFileDialog objSFD = new System.Windows.Forms.SaveFileDialog();
-
-            objSFD.Filter = "Google Earth KML (*.kml)|*.kml";
-            objSFD.AddExtension = true;
-
             string filename = string.Empty;
 
-            if (objSFD.ShowDialog() == System.Windows.Forms.DialogResult.OK) filename = objSFD.FileName; else return;
+            using (System.Windows.Forms.SaveFileDialog objSFD = new System.Windows.Forms.SaveFileDialog())
+            {
+                objSFD.Filter = "Google Earth KML (*.kml)|*.kml";
+                objSFD.AddExtension = true;
+
+                if (objSFD.ShowDialog() == System.Windows.Forms.DialogResult.OK) filename = objSFD.FileName; else return;
+            }
 
             XDocument xDoc = new XDocument();
             XDeclaration xDec = new XDeclaration("1.0", "UTF-8", "yes");
@@ -111,12 +114,12 @@ namespace norrarix.Plugins
 
         private XElement getDocument(List<ISimWorldCord> PL, string filename)
         {
-            XElement mDocument = new XElement(XName.Get("Document", ""));
+            XElement mDocument = new XElement(XName.Get("Document", KmlNamespace));
             XElement aNode = null;
 
-            mDocument.Add(new XElement(XName.Get("name", ""), filename)); // Document / name
-            mDocument.Add(new XElement(XName.Get("open", ""), "1")); // Document / open
-            mDocument.Add(new XElement(XName.Get("visibility", ""), "1")); // Document / visibility
+            mDocument.Add(new XElement(XName.Get("name", KmlNamespace), filename)); // Document / name
+            mDocument.Add(new XElement(XName.Get("open", KmlNamespace), "1")); // Document / open
+            mDocument.Add(new XElement(XName.Get("visibility", KmlNamespace), "1")); // Document / visibility
 
             mDocument.Add(getFolders(PL));
 
@@ -128,12 +131,12 @@ namespace norrarix.Plugins
         {
             XElement aNode = null;
 
-            XElement mFolder = new XElement(XName.Get("Folder", ""));
+            XElement mFolder = new XElement(XName.Get("Folder", KmlNamespace));
 
-            mFolder.Add(new XElement(XName.Get("name", ""), "Points")); 
-            mFolder.Add(new XElement(XName.Get("open", ""), "1"));
-            mFolder.Add(new XElement(XName.Get("visibility", ""), "1"));
-            mFolder.Add(new XElement(XName.Get("description", ""), "Created by 'KML_ExportLT' plugin"));
+            mFolder.Add(new XElement(XName.Get("name", KmlNamespace), "Points")); 
+            mFolder.Add(new XElement(XName.Get("open", KmlNamespace), "1"));
+            mFolder.Add(new XElement(XName.Get("visibility", KmlNamespace), "1"));
+            mFolder.Add(new XElement(XName.Get("description", KmlNamespace), "Created by 'KML_ExportLT' plugin"));
 
             mFolder.Add(getPointElements(PL));
        
@@ -155,18 +158,18 @@ namespace norrarix.Plugins
         private XElement getSinglePointElement(ISimWorldCord P)
         {
             XElement aNode = null;
-            XElement mPlacemark = new XElement(XName.Get("Placemark", "")); // Document / Folder / Placemark
+            XElement mPlacemark = new XElement(XName.Get("Placemark", KmlNamespace)); // Document / Folder / Placemark
 
-            mPlacemark.Add(new XElement(XName.Get("name", ""), P.Code));
-            mPlacemark.Add(new XElement(XName.Get("description", ""), P.Description));
+            mPlacemark.Add(new XElement(XName.Get("name", KmlNamespace), P.Code));
+            mPlacemark.Add(new XElement(XName.Get("description", KmlNamespace), P.Description));
 
-            XElement mPoint = new XElement(XName.Get("Point", ""));
+            XElement mPoint = new XElement(XName.Get("Point", KmlNamespace));
             if (P.Code != null)
                 mPoint.Add(new XAttribute(XName.Get("id", ""), P.Code)); // Document / Folder /  Placemark / Point
 
-            mPoint.Add(new XElement(XName.Get("extrude", ""), "0"));
-            mPoint.Add(new XElement(XName.Get("altitudeMode", ""), "clampToGround"));
-            mPoint.Add(new XElement(XName.Get("coordinates", ""), P.LongitudeDecimal.ToString() + ", " + P.LatitudeDecimal.ToString() + ", " + P.Height.ToString()));
+            mPoint.Add(new XElement(XName.Get("extrude", KmlNamespace), "0"));
+            mPoint.Add(new XElement(XName.Get("altitudeMode", KmlNamespace), "clampToGround"));
+            mPoint.Add(new XElement(XName.Get("coordinates", KmlNamespace), P.LongitudeDecimal.ToString(CultureInfo.InvariantCulture) + "," + P.LatitudeDecimal.ToString(CultureInfo.InvariantCulture) + "," + P.Height.ToString(CultureInfo.InvariantCulture)));
 
             mPlacemark.Add(mPoint);
 

@@ -88,7 +88,7 @@ namespace norrarix.Measurements.InstrumentFormats
                 return objFJ;
             string fullFile;
             fullFile = MyProject.Computer.FileSystem.ReadAllText(FullPathFileName);
-            var lines = fullFile.Split(Conversions.ToChar(Constants.vbCr)).ToList();
+            var lines = fullFile.Replace(Constants.vbCrLf, Constants.vbLf).Replace(Constants.vbLf, Constants.vbCrLf).Split(Conversions.ToChar(Constants.vbCr)).ToList();
             var blnUsed = false;
             var intLineNumber = 0;
             try
@@ -157,7 +157,8 @@ namespace norrarix.Measurements.InstrumentFormats
                             if (row.Length > 100)
                             {
                                 objMeas.SD_InMeters = Conversions.ToDouble(row.Substring(81, 16)) / 1000.0d;
-                                objMeas.TH_InMeters = Conversions.ToDouble(row.Substring(129, 16)) / 1000.0d;
+                                if (row.Length >= 145)
+                                    objMeas.TH_InMeters = Conversions.ToDouble(row.Substring(129, 16)) / 1000.0d;
                             }
                             else
                             {
@@ -170,7 +171,7 @@ namespace norrarix.Measurements.InstrumentFormats
                                     {
                                         var dist = Math.Sqrt(Math.Pow(objPointOne.X - objPointTwo.X, 2.0d) + Math.Pow(objPointOne.Y - objPointTwo.Y, 2.0d));
                                         objMeas.SD_InMeters = dist;
-                                        objMeas.VA_InRad = getRad("0.0");
+                                        objMeas.VA_InRad = getRad("100");
                                         objMeas.TH_InMeters = objSetup.InstrumentHeight_InMeters;
                                         isset = true;
                                     }

@@ -139,7 +139,8 @@ namespace norrarix.Measurements.InstrumentFormats
                 return new SimFJ();
             System.IO.StreamReader sr = new System.IO.StreamReader(FullPathFileName);
             string content = sr.ReadToEnd();
-            string[] cos = content.Split('\r');
+            sr.Close();
+            string[] cos = content.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
             int c = 0;
             int setupCount = 0;
             string tempStr = "";
@@ -244,6 +245,9 @@ namespace norrarix.Measurements.InstrumentFormats
         private double getLength(string str)
         {
             double dbl = 0;
+            // -999 marks a blank field and is kept as it is.
+            if (str == "-999")
+                return -999;
             switch (mLengths) {
                 case LenghtType.Meters:
                     dbl = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(str);
@@ -264,6 +268,8 @@ namespace norrarix.Measurements.InstrumentFormats
         private double getRad(string str)
         {
             double dbl = 0;
+            if (str == "-999")
+                return -999;
             switch (mAngles) {
                 case AngleType.Grads:
                     dbl = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(str) * Math.PI / 200;

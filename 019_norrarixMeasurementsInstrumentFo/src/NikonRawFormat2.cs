@@ -23,7 +23,7 @@ namespace norrarix.Measurements.InstrumentFormats {
         private string mName;
         private string msn;
         AngleType mAngles;
-        LenghtType mLengths;
+        LenghtType mLengths = LenghtType.Meters;
         public NikonRawFormat2()
             : base() {
 
@@ -119,7 +119,8 @@ namespace norrarix.Measurements.InstrumentFormats {
             norrarix.Measurements.SimTrans.ISimPoint point;
             StreamReader str = new StreamReader(FullPathFileName);
             string data = str.ReadToEnd();
-            string[] arr = data.Split('\r');
+            str.Close();
+            string[] arr = data.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
             string[] Fields;
             int TheFilIndex = 0;
             try

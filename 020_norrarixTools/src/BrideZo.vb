@@ -125,11 +125,9 @@ Public Class BrideZo
                         Case ExcelDataSchemaType.OfString
                             xlSheet.RANGE(Key).VALUE = CStr(oval)
                         Case ExcelDataSchemaType.OfNumber
-                            ' The number is written as text formatted by .NET under the current
-                            ' culture, e.g. 1234.5 with "0.00" gives "1234.50" where the decimal
-                            ' separator is a dot. Excel's NumberFormat is then set to the same
-                            ' pattern string.
-                            xlSheet.RANGE(Key).VALUE = CDbl(oval).ToString(OCell.NumberFormat)
+                            ' The number is written as a number; Excel's NumberFormat, set below,
+                            ' shows it with the cell's pattern, e.g. 1234.5 with "0.00" as 1234.50.
+                            xlSheet.RANGE(Key).VALUE = CDbl(oval)
                     End Select
                     xlSheet.range(Key).NumberFormat = OCell.NumberFormat
                 Next
@@ -159,9 +157,8 @@ Public Class BrideZo
 
         Dim isfirstrecord As Boolean = False
         Try
-            ' The bounds are inclusive, so NumberOfLines + 1 rows are read, e.g. firstLine 2 and
-            ' NumberOfLines 3 read rows 2 to 5.
-            For ii As Integer = firstLine To firstLine + NumberOfLines
+            ' NumberOfLines rows are read, e.g. firstLine 2 and NumberOfLines 3 read rows 2 to 4.
+            For ii As Integer = firstLine To firstLine + NumberOfLines - 1
 
                 oDat = New T
                 isfirstrecord = True
@@ -190,9 +187,10 @@ Public Class BrideZo
             Next
 
         Catch ex As Exception
-            ' The record being filled when the error occurred is not added. The caller gets the
-            ' rows read so far.
+            ' The record being filled when the error occurred is not added. XLMessage reports the
+            ' failure and the caller gets the rows read so far.
             xlApp.visible = True
+            RaiseEvent XLMessage("Αποτυχία ανάγνωσης", "Έγινε προσπάθεια ανάγνωσης από το Microsoft Excel, αλλά προέκυψε σφάλμα.", False)
             Return oList
         End Try
 

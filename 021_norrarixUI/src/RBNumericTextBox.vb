@@ -106,9 +106,9 @@ Public Class RBNumericTextBox
     Private Sub txtVal_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         HasError = False
 
+        ' A blank box stands for zero, which then goes through the checks below.
         If Me.Text.Trim = "" Then
             Me.Text = 0.ToString(NumberFormat)
-            Exit Sub
         End If
 
         If Not IsNumeric(Me.Text) Then
@@ -119,7 +119,8 @@ Public Class RBNumericTextBox
             Exit Sub
         End If
 
-        Dim val As Double = CDbl(Me.Text)
+        ' The checks are on the value rounded to DecimalDigits, the value that is kept.
+        Dim val As Double = Math.Round(CDbl(Me.Text), DecimalDigits)
         If Not AllowZero AndAlso val = 0 Then
             e.Cancel = True
             Me.SelectAll()
@@ -142,7 +143,7 @@ Public Class RBNumericTextBox
             Exit Sub
         End If
         For Each d As Double In InvalidValues
-            ' This is an exact match on the parsed value before rounding to DecimalDigits.
+            ' This is an exact match on the value rounded to DecimalDigits.
             If val = d Then
                 e.Cancel = True
                 Me.SelectAll()

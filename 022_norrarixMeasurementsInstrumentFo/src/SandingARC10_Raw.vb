@@ -129,11 +129,17 @@ Public Class SandingARC10_Raw
                     Case "Y"
                         mLengths = LenghtType.Yards
                 End Select
-                ' A UNITS record needs three words, or this throws and stops the import. Only
-                ' GON changes the angle unit; other values keep the previous setting.
+                ' A UNITS record needs three words, or this throws and stops the import. GON,
+                ' DEG, MIL and RAD set the angle unit; other values keep the previous setting.
                 Select Case col(2).Trim
                     Case "GON"
                         mAngles = AngleType.Grads
+                    Case "DEG"
+                        mAngles = AngleType.Degrees
+                    Case "MIL"
+                        mAngles = AngleType.Mils
+                    Case "RAD"
+                        mAngles = AngleType.Rads
                     Case Else
                 End Select
         End Select
@@ -153,8 +159,9 @@ Public Class SandingARC10_Raw
         Dim stemp As String
         stemp = r.ReadToEnd
         r.Close()
-        ' Records are split on CR only; the LF of each CRLF pair is removed per line below.
-        Dim list As String() = stemp.Split(ChrW(13))
+        ' Records are split on CR only, after each lone LF is made a CR LF pair; the LF of each
+        ' pair is removed per line below.
+        Dim list As String() = stemp.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf).Split(ChrW(13))
 
         Dim pg As ISimPoint
         Dim s As String()
@@ -273,8 +280,16 @@ Public Class SandingARC10_Raw
     End Function
 
     Private Function getRad(str As String) As Double
-        ' Treats the value as gons, where 200 gon is pi radians. For example, 100 becomes
-        ' pi/2, about 1.5708.
+        ' Converts from the unit set by the CO UNITS record, gons at first, where 200 gon is
+        ' pi radians. For example, 100 becomes pi/2, about 1.5708.
+        Select Case mAngles
+            Case AngleType.Degrees
+                Return CDbl(str) * Math.PI / 180.0#
+            Case AngleType.Mils
+                Return CDbl(str) * Math.PI / 3200.0#
+            Case AngleType.Rads
+                Return CDbl(str)
+        End Select
         Return CDbl(str) * Math.PI / 200.0#
     End Function
 

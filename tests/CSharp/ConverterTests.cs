@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Reflection;
-using System.Windows.Forms;
 using norrarix.Example;
 using norrarix.Measurements.Plugin;
 using norrarix.Measurements.SimTrans;
@@ -93,12 +91,15 @@ namespace norrarix.Tests
             S(fj.Setups[0], "ST1", 1.55, "P1", "P2");
             M(fj.Setups[0].Measurements[1], "P2", 250.5 * G, 101.25 * G, 60.5, 1.7);
             S(fj.Setups[1], "ST2", 1.45, "ST1");
+            M(fj.Setups[1].Measurements[0], "ST1", 0, 104.5 * G, 45.12, 1.5);
         }
 
         [Fact]
         public void SunwayTextFormatReadsStationsBacksightsAndCoordinates()
         {
             var fj = ConvertSample("SunwayATS120M_TextFormat", "sunway.txt");
+            // the file is released
+            using (File.Open(DataPath("sunway.txt"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)) { }
             Assert.Equal(2, fj.Setups.Count);
             S(fj.Setups[0], "ST1", 1.55, "ST2", "P1");
             M(fj.Setups[0].Measurements[0], "ST2", 0, 100 * G, 50, 1.5);
@@ -153,8 +154,8 @@ namespace norrarix.Tests
             Assert.Equal(2, fj.Setups.Count);
             S(fj.Setups[0], "ST1", 1.55, "P1", "ST2");
             M(fj.Setups[0].Measurements[0], "P1", 100 * G, 95.5 * G, 45.123, 1.6);
-            // a short observation takes its distance from the known points and the instrument height
-            M(fj.Setups[0].Measurements[1], "ST2", 0, 0, 50, 1.55);
+            // a short observation is horizontal, its distance from the known points and the instrument height
+            M(fj.Setups[0].Measurements[1], "ST2", 0, 100 * G, 50, 1.55);
             S(fj.Setups[1], "ST2", 1.45, "ST1");
             M(fj.Setups[1].Measurements[0], "ST1", 200 * G, 104.5 * G, 50, 1.5);
             Assert.Equal(2, fj.KnownPoints.Count);
@@ -240,6 +241,8 @@ namespace norrarix.Tests
         [InlineData("LeicaIDXConverter", "leica.idx", 21, "2,\"P3\",1,x,95,40,1.6,0;", "Error in line: 22", 1)]
         [InlineData("NikonXF_Raw", "nikon.raw", 9, "OB,OPST1,FPP3,ARx,ZE95.3000,SD40.000,--Bad", "Error occured in Line: 10", 1)]
         [InlineData("NikonRawFormat2", "nikon2.nik", 7, "SS,P3,1.600,40.000,x,95.5000,,Bad", "Error occured in Line: 8", 1)]
+        [InlineData("LeicaGSI_8_Format", "gsi8.GSI", 2, "110009+000000P3 21.324+0000000x 22.324+0 31..00+0 51....+0 81..00+0 82..00+0 87..10+0", "Error occured in Line: 3", 1)]
+        [InlineData("eSurveyE3", "e3.dat", 7, "E,P3,x,0,1.6,0,40", "Error occured in Line: 8", 1)]
         public void UnreadableLineIsReportedAndWhatCameBeforeIsKept(string className, string sample, int at, string bad, string error, int measurements)
         {
             var fj = Convert(className, WithBadLine(sample, at, bad));
@@ -253,22 +256,6 @@ namespace norrarix.Tests
             var fj = Convert("XRTC4FConverter", WithBadLine("xrtc4.txm", 2, "P3,ST1,0,1.600,x,95,40,1.550"));
             Assert.Equal(new[] { "Error reading file" }, errors);
             Assert.Empty(fj.Setups);
-        }
-
-        [Theory]
-        [InlineData("LeicaGSI_8_Format", "gsi8.GSI", 2, "110009+000000P3 21.324+0000000x 22.324+0 31..00+0 51....+0 81..00+0 82..00+0 87..10+0", "Error occured in Line: 3")]
-        [InlineData("eSurveyE3", "e3.dat", 7, "E,P3,x,0,1.6,0,40", "Error occured in Line: 8")]
-        public void UnreadableLineIsShownInAMessageBox(string className, string sample, int at, string bad, string error)
-        {
-            var shown = new List<string>();
-            var fj = Dialogs.Answering(form =>
-            {
-                shown.AddRange(form.GetType().GetFields(BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public)
-                    .Where(f => f.FieldType == typeof(string)).Select(f => (string)f.GetValue(form)));
-                form.Close();
-            }, () => Convert(className, WithBadLine(sample, at, bad)));
-            Assert.Contains(error, shown);
-            Assert.Single(fj.Setups.Single().Measurements);
         }
     }
 }

@@ -21,8 +21,10 @@ namespace norrarix.Tests
             var replies = new Queue<string>(answers);
             var points = Dialogs.Answering(form =>
             {
-                Dialogs.All(form).OfType<TextBox>().First().Text = replies.Dequeue();
-                Dialogs.All(form).OfType<Button>().First(b => b.DialogResult == DialogResult.OK || b.Text == "OK").PerformClick();
+                // a null answer presses Cancel
+                var reply = replies.Dequeue();
+                if (reply != null) Dialogs.All(form).OfType<TextBox>().First().Text = reply;
+                Dialogs.All(form).OfType<Button>().First(b => b.Text == (reply == null ? "Cancel" : "OK")).PerformClick();
             }, importer.Import);
             Assert.Empty(replies);
             return points;
@@ -45,6 +47,13 @@ namespace norrarix.Tests
             Assert.Equal(new[] { "B1", "B2" }, points.Select(p => p.Code));
             Assert.Equal(new[] { 100, 200, 12.5 }, new[] { points[0].X, points[0].Y, points[0].Z });
             Assert.Equal(new[] { 120.0, 220, 0 }, new[] { points[1].X, points[1].Y, points[1].Z });
+            Assert.Empty(errors);
+        }
+
+        [Fact]
+        public void AcadBlockPointImporterStopsWhenTheTagsAreCancelled()
+        {
+            Assert.Empty(Import("AcadBlockPointImporter", "drawing.txt", "nospace", null));
             Assert.Empty(errors);
         }
 

@@ -1,7 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Windows.Forms;
 using System.Xml.Linq;
 using norrarix.Example;
@@ -37,19 +39,30 @@ namespace norrarix.Tests
                 controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "Save").PerformClick();
             }, () =>
             {
-                exporter.Export(new List<ISimWorldCord>
+                // a culture with a decimal comma
+                var culture = Thread.CurrentThread.CurrentCulture;
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+                try
                 {
-                    new SimWorldCord("A", 37.5, 23.25, 100.5, "Mast"),
-                    new SimWorldCord("B", 38, 24, 0, "IP")
-                });
+                    exporter.Export(new List<ISimWorldCord>
+                    {
+                        new SimWorldCord("A", 37.5, 23.25, 100.5, "Mast"),
+                        new SimWorldCord("B", 38, 24, 0, "IP")
+                    });
+                }
+                finally
+                {
+                    Thread.CurrentThread.CurrentCulture = culture;
+                }
                 return true;
             });
 
             Assert.Equal(new[] { "Successfully saved to " + file }, messages);
-            var marks = XDocument.Load(file).Descendants("Placemark").ToList();
-            Assert.Equal(new[] { "A", "B" }, marks.Select(m => m.Element("name").Value));
-            Assert.Equal(new[] { "Mast", "IP" }, marks.Select(m => m.Element("description").Value));
-            Assert.Equal("23.25, 37.5, 100.5", marks[0].Descendants("coordinates").Single().Value);
+            XNamespace kml = "http://www.opengis.net/kml/2.2";
+            var marks = XDocument.Load(file).Descendants(kml + "Placemark").ToList();
+            Assert.Equal(new[] { "A", "B" }, marks.Select(m => m.Element(kml + "name").Value));
+            Assert.Equal(new[] { "Mast", "IP" }, marks.Select(m => m.Element(kml + "description").Value));
+            Assert.Equal("23.25,37.5,100.5", marks[0].Descendants(kml + "coordinates").Single().Value);
             Assert.Empty(errors);
         }
 

@@ -37,14 +37,18 @@ Public Class BrideZoTests
         Assert.Equal({"P1", "P2"}, back.Select(Function(p) p.Code))
         Assert.Equal({1000.5, 1010.0}, back.Select(Function(p) p.X))
         Assert.Equal(2010.125, back(1).Y)
-        ' Without breakOnBlank the blank rows up to NumberOfLines + 1 come back as records.
-        Assert.Equal(4, bridge.Collect(Of SimPoint)(2, False, 3).Count)
+        ' Without breakOnBlank the blank rows up to NumberOfLines come back as records.
+        Assert.Equal(3, bridge.Collect(Of SimPoint)(2, False, 3).Count)
 
-        ' A second bridge attaches to the same Excel and reads the title row.
+        ' A second bridge attaches to the same Excel and reads the title row, then a number as it was sent.
         attached = NewBridge("A Code s", "B Description s")
         Assert.True(attached.ConnectToExisting())
-        Dim titles = attached.Collect(Of SimPoint)(1, True, 0).Single()
-        Assert.Equal({"Code", "Easting"}, {titles.Code, titles.Description})
+        Dim rows = attached.Collect(Of SimPoint)(1, True, 2)
+        Assert.Equal({"Code", "Easting", "P1", "1000.5"}, {rows(0).Code, rows(0).Description, rows(1).Code, rows(1).Description})
         Assert.Single(Messages)
+
+        ' Text in a numeric column stops the reading and is reported.
+        Assert.Empty(bridge.Collect(Of SimPoint)(1, True, 2))
+        Assert.Equal("Αποτυχία ανάγνωσης|False", Messages.Last())
     End Sub
 End Class

@@ -87,6 +87,7 @@ Public Class FormsTests
 
         box.AllowZero = False
         Assert.False(valid("0"))
+        Assert.False(valid(""))
         box.AllowNegativeValues = False
         Assert.False(valid("-20"))
         box.MaximumValue = 100

@@ -35,6 +35,7 @@ Public Class SandingARC10Tests
         Assert.Equal(1.45 * Ft, fj.Setups(1).InstrumentHeight_InMeters, 9)
         Assert.Equal(50 * Ft, fj.Setups(1).Measurements(0).SD_InMeters, 9)
         Assert.Equal(1.5 * Ft, fj.Setups(1).Measurements(0).TH_InMeters, 9)
+        Assert.Equal(200 * Math.PI / 180, fj.Setups(1).Measurements(0).HA_InRad, 9)
         Dim p1 = fj.Setups(0).Measurements(0)
         Assert.Equal("Corner", p1.Description)
         Assert.Equal(100 * G, p1.HA_InRad, 9)

@@ -75,7 +75,7 @@ namespace norrarix.Measurements.InstrumentFormats
         }
 
         AngleType mAngles;
-        LenghtType mLengths;
+        LenghtType mLengths = LenghtType.Meters;
         private enum AngleType
         {
             Grads,
@@ -153,7 +153,7 @@ namespace norrarix.Measurements.InstrumentFormats
             string file = sr.ReadToEnd();
             sr.Close();
             file = file.Replace("\t", " ");
-            string[] data = file.Split('\r');
+            string[] data = file.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
             ISimMeasurement m;
             ISimSetup setup = null;
             ISimPoint point;
