@@ -92,7 +92,7 @@ namespace norrarix.Plugins
             XDeclaration xDec = new XDeclaration("1.0", "UTF-8", "yes");
             xDoc.Declaration = xDec;
 
-            XElement mKML = new XElement(XName.Get("kml", "http://www.opengis.net/kml/2.2"));
+            XElement mKML = new XElement(XName.Get("kml", KmlNamespace));
 
             mKML.Add(new XAttribute(XName.Get("xmlns", ""), "http://www.opengis.net/kml/2.2"));
             mKML.Add(new XAttribute(XName.Get("gx", "http://www.w3.org/2000/xmlns/"), "http://www.google.com/kml/ext/2.2"));
