@@ -45,8 +45,7 @@ namespace norrarix.Interfaces.Help.SimEntities {
         }
 
         public ISimWorldCord Clone(ISimWorldCord other) {
-            SimWorldCord _wordCord = new SimWorldCord(Code, this.LatitudeDecimal, this.LongitudeDecimal, this.Height, this.Description);
-            return _wordCord;
+            return new SimWorldCord(Code, this.LatitudeDecimal, this.LongitudeDecimal, this.Height, this.Description);
         }
 
         public string Code {

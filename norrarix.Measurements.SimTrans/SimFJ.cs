@@ -5,16 +5,16 @@ namespace norrarix.Measurements.SimTrans
     public class SimFJ : ISimFJ
     {
         private List<ISimSetup> mSetUps;
-        private List<ISimPoint> mPoL;
+        private List<ISimPoint> mKnownPoints;
 
         public SimFJ()
         {
             mSetUps = new List<ISimSetup>();
-            mPoL = new List<ISimPoint>();
+            mKnownPoints = new List<ISimPoint>();
         }
 
         public List<ISimSetup> Setups => mSetUps;
-        public List<ISimPoint> KnownPoints => mPoL;
+        public List<ISimPoint> KnownPoints => mKnownPoints;
     }
 
     public class SimMeasurement : ISimMeasurement
@@ -72,7 +72,7 @@ namespace norrarix.Measurements.SimTrans
     {
         private string mCode;
         private double mX;
-        private double m_Y;
+        private double mY;
         private double mZ;
         private string mDes;
 
@@ -94,8 +94,8 @@ namespace norrarix.Measurements.SimTrans
 
         public double Y
         {
-            get { return m_Y; }
-            set { m_Y = value; }
+            get { return mY; }
+            set { mY = value; }
         }
 
         public double Z
@@ -116,7 +116,7 @@ namespace norrarix.Measurements.SimTrans
     {
         private string mName;
         private List<ISimMeasurement> mList;
-        private double mIns;
+        private double mInstrumentHeight;
         private string mStation;
 
         public SimSetup() => mList = new List<ISimMeasurement>();
@@ -135,8 +135,8 @@ namespace norrarix.Measurements.SimTrans
 
         public double InstrumentHeight_InMeters
         {
-            get { return mIns; }
-            set { mIns = value; }
+            get { return mInstrumentHeight; }
+            set { mInstrumentHeight = value; }
         }
 
         public string StationCode
