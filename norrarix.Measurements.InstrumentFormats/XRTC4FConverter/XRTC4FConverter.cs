@@ -95,12 +95,10 @@ namespace norrarix.Measurements.InstrumentFormats
 
         public ISimFJ Convert(string FullPathFileName)
         {
-            ISimFJ aReturn;
-
             ISimFJ fjRes = new SimFJ();
             if (!My.MyProject.Computer.FileSystem.FileExists(FullPathFileName))
             {
-                aReturn = fjRes;
+                return fjRes;
             }
             else
             {
@@ -149,11 +147,7 @@ namespace norrarix.Measurements.InstrumentFormats
                 }
                 catch (Exception ex)
                 {
-                    {
-                        var withBlock = ErrorOccuredInFile;
-                        if (withBlock != null)
-                            withBlock("Error reading file");
-                    }
+                    ErrorOccuredInFile?.Invoke("Error reading file");
                     return fjRes;
                 }
 
@@ -172,11 +166,8 @@ namespace norrarix.Measurements.InstrumentFormats
                 }
 
 
-                aReturn = fjRes;
+                return fjRes;
             }
-
-            return aReturn;
-
         }
 
         #endregion

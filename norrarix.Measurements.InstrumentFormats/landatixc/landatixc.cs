@@ -79,52 +79,52 @@ namespace norrarix.Measurements.InstrumentFormats
 
         public ISimFJ Convert(string FullPathFileName)
         {
-            ISimFJ foolish = new SimFJ();
-            if (!My.MyProject.Computer.FileSystem.FileExists(FullPathFileName)) return foolish;
+            ISimFJ fj = new SimFJ();
+            if (!My.MyProject.Computer.FileSystem.FileExists(FullPathFileName)) return fj;
             string text = My.MyProject.Computer.FileSystem.ReadAllText(FullPathFileName);
             List<string> list = text.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r').ToList();
             ISimSetup simSetup = null;
-            var num = 0;
-            var flag3 = false;
+            var lineNumber = 0;
+            var backsightLineNext = false;
             try
             {
                 foreach (string value in list)
                 {
-                    num = checked(num + 1);
-                    string text2 = value.Replace("\n", "");
-                    string[] array = text2.Split(',');
-                    if (array.Count() == 2)
-                        if (!flag3)
+                    lineNumber = checked(lineNumber + 1);
+                    string line = value.Replace("\n", "");
+                    string[] fields = line.Split(',');
+                    if (fields.Count() == 2)
+                        if (!backsightLineNext)
                         {
                             if (!(simSetup is null))
                             {
-                                if (simSetup.Measurements.Count > 0) foolish.Setups.Add(simSetup);
+                                if (simSetup.Measurements.Count > 0) fj.Setups.Add(simSetup);
                                 simSetup = null;
                             }
 
-                            string text4 = array[0].Trim();
-                            text4 = CutTrailingZeros(text4).Trim();
+                            string stationCode = fields[0].Trim();
+                            stationCode = CutTrailingZeros(stationCode).Trim();
                             simSetup = new SimSetup
                             {
-                                StationCode = text4
+                                StationCode = stationCode
                             };
-                            simSetup.InstrumentHeight_InMeters = Conversions.ToDouble(array[1].Trim());
-                            flag3 = true;
+                            simSetup.InstrumentHeight_InMeters = Conversions.ToDouble(fields[1].Trim());
+                            backsightLineNext = true;
                         }
                         else
                         {
-                            flag3 = false;
+                            backsightLineNext = false;
                             continue;
                         }
 
-                    if (array.Count() == 5)
+                    if (fields.Count() == 5)
                     {
                         var simMeasurement = new SimMeasurement();
-                        simMeasurement.Code = CutTrailingZeros(array[0].Trim());
-                        simMeasurement.HA_InRad = getRad(CutTrailingZeros(array[1]).Trim());
-                        simMeasurement.VA_InRad = getRad(CutTrailingZeros(array[2]).Trim());
-                        simMeasurement.SD_InMeters = Conversions.ToDouble(CutTrailingZeros(array[3].Trim()));
-                        simMeasurement.TH_InMeters = Conversions.ToDouble(CutTrailingZeros(array[4].Trim()));
+                        simMeasurement.Code = CutTrailingZeros(fields[0].Trim());
+                        simMeasurement.HA_InRad = getRad(CutTrailingZeros(fields[1]).Trim());
+                        simMeasurement.VA_InRad = getRad(CutTrailingZeros(fields[2]).Trim());
+                        simMeasurement.SD_InMeters = Conversions.ToDouble(CutTrailingZeros(fields[3].Trim()));
+                        simMeasurement.TH_InMeters = Conversions.ToDouble(CutTrailingZeros(fields[4].Trim()));
                         simSetup.Measurements.Add(simMeasurement);
                         simMeasurement = null;
                     }
@@ -132,25 +132,21 @@ namespace norrarix.Measurements.InstrumentFormats
             }
             catch (Exception ex)
             {
-                ProjectData.SetProjectError(ex);
-                ITotalStationPlugin.ErrorOccuredInFileEventHandler errorOccuredInFileEvent =
-                    ErrorOccuredInFile;
-                errorOccuredInFileEvent?.Invoke("Error in line: " + num);
-                ProjectData.ClearProjectError();
+                ErrorOccuredInFile?.Invoke("Error in line: " + lineNumber);
             }
 
             if (!(simSetup is null))
             {
-                if (simSetup.Measurements.Count > 0) foolish.Setups.Add(simSetup);
+                if (simSetup.Measurements.Count > 0) fj.Setups.Add(simSetup);
                 simSetup = null;
             }
 
-            return foolish;
+            return fj;
         }
 
         private double getRad(string str)
         {
-            return Conversions.ToDouble(str) * 3.1415926535897931d / 200.0;
+            return Conversions.ToDouble(str) * Math.PI / 200.0;
         }
 
         public string CutTrailingZeros(string s)
