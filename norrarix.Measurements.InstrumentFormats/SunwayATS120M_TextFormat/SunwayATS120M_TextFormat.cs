@@ -81,9 +81,8 @@ namespace norrarix.Measurements.InstrumentFormats
                 string t = r.ReadToEnd();
                 r.Close();
                 string[] lines = t.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
-                string[] fine;
+                string[] fields;
                 int setupcounter = 0;
-                string hfg = "";
                 int i = default;
                 try
                 {
@@ -92,9 +91,9 @@ namespace norrarix.Measurements.InstrumentFormats
                         i = x + 1;
                         if (lines[x].Trim() == "")
                             break;
-                        fine = lines[x].Split(',');
-                        fine[0] = Strings.Replace(fine[0], "\n", "");
-                        switch (fine[0].Trim())
+                        fields = lines[x].Split(',');
+                        fields[0] = Strings.Replace(fields[0], "\n", "");
+                        switch (fields[0].Trim())
                         {
                             case "STA":
                                 {
@@ -114,21 +113,20 @@ namespace norrarix.Measurements.InstrumentFormats
                                     }
 
                                     objSetup.Name = "Setup:" + setupcounter.ToString();
-                                    objSetup.StationCode = fine[1].Trim();
-                                    objSetup.InstrumentHeight_InMeters = Conversions.ToDouble(fine[8]);
-                                    objFJ.KnownPoints.Add(new norrarix.Measurements.SimTrans.SimPoint() { Code = fine[1].Trim(), X = Conversions.ToDouble(fine[6].Trim()), Y = Conversions.ToDouble(fine[5].Trim()), Z = Conversions.ToDouble(fine[7].Trim()) });
+                                    objSetup.StationCode = fields[1].Trim();
+                                    objSetup.InstrumentHeight_InMeters = Conversions.ToDouble(fields[8]);
+                                    objFJ.KnownPoints.Add(new norrarix.Measurements.SimTrans.SimPoint() { Code = fields[1].Trim(), X = Conversions.ToDouble(fields[6].Trim()), Y = Conversions.ToDouble(fields[5].Trim()), Z = Conversions.ToDouble(fields[7].Trim()) });
                                     break;
                                 }
 
                             case "BS":
                                 {
-                                    hfg = fine[1].Trim();
                                     norrarix.Measurements.SimTrans.ISimMeasurement msr = new norrarix.Measurements.SimTrans.SimMeasurement();
-                                    msr.Code = hfg;
-                                    msr.HA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fine[2])));
-                                    msr.VA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fine[3])));
-                                    msr.SD_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fine[4])));
-                                    msr.TH_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fine[8])));
+                                    msr.Code = fields[1].Trim();
+                                    msr.HA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fields[2])));
+                                    msr.VA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fields[3])));
+                                    msr.SD_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fields[4])));
+                                    msr.TH_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fields[8])));
                                     objSetup.Measurements.Add(msr);
                                     msr = null;
                                     break;
@@ -136,20 +134,20 @@ namespace norrarix.Measurements.InstrumentFormats
 
                             case "SC":
                                 {
-                                    if ((fine[2].Trim() ?? "") != "")
+                                    if (fields[2].Trim() != "")
                                     {
                                         norrarix.Measurements.SimTrans.ISimMeasurement msr = new norrarix.Measurements.SimTrans.SimMeasurement();
-                                        msr.Code = fine[1].Trim();
-                                        msr.HA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fine[2])));
-                                        msr.VA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fine[3])));
-                                        msr.SD_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fine[4])));
-                                        msr.TH_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fine[8])));
+                                        msr.Code = fields[1].Trim();
+                                        msr.HA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fields[2])));
+                                        msr.VA_InRad = getRad(Conversions.ToString(Conversions.ToDouble(fields[3])));
+                                        msr.SD_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fields[4])));
+                                        msr.TH_InMeters = getLength(Conversions.ToString(Conversions.ToDouble(fields[8])));
                                         objSetup.Measurements.Add(msr);
                                         msr = null;
                                     }
 
-                                    if ((fine[6].Trim() ?? "") != "")
-                                        objFJ.KnownPoints.Add(new norrarix.Measurements.SimTrans.SimPoint() { Code = fine[1].Trim(), X = Conversions.ToDouble(fine[6].Trim()), Y = Conversions.ToDouble(fine[5].Trim()), Z = Conversions.ToDouble(fine[7].Trim()) });
+                                    if (fields[6].Trim() != "")
+                                        objFJ.KnownPoints.Add(new norrarix.Measurements.SimTrans.SimPoint() { Code = fields[1].Trim(), X = Conversions.ToDouble(fields[6].Trim()), Y = Conversions.ToDouble(fields[5].Trim()), Z = Conversions.ToDouble(fields[7].Trim()) });
                                     break;
                                 }
                         }

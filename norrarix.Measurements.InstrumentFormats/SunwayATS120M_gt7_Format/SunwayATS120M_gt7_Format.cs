@@ -95,8 +95,7 @@ namespace norrarix.Measurements.InstrumentFormats
         {
             get 
             {
-                var functionReturnValue = default(List<string>);
-                functionReturnValue = new List<string>();
+                var functionReturnValue = new List<string>();
                 functionReturnValue.Add("Sunway gt7 Files (*.gt7)|*.gt7");
                 functionReturnValue.Add("All Files (*.*)|*.*");
                 return functionReturnValue;
@@ -132,26 +131,24 @@ namespace norrarix.Measurements.InstrumentFormats
             else
             {
                 //Initialize Variables
-                int j = 0;
+                int setupCount = 0;
                 string strFile;
                 string[] strLine;
-                string strList;
                 string[] strData;
-                int k = 0;
-                string u = "None";
+                int lineNumber = 0;
+                string pointCode = "None";
                 //read gt7
                 using (var reader = new System.IO.StreamReader(FullPathFileName))
                 {
                     strFile = reader.ReadToEnd();
                 }
-                strList = strFile;
-                strLine = strList.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
+                strLine = strFile.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
                 try
                 {
                     var loopTo2 =  System.Linq.Enumerable.Count(strLine) - 1;
                     for (int i = 0; i <= loopTo2; i = checked(i + 1))
                     {
-                        k = checked(i + 1);
+                        lineNumber = checked(i + 1);
                         if (string.CompareOrdinal(strLine[i].Trim(), "") == 0)
                         {
                             //IsEmpty for Point
@@ -173,39 +170,39 @@ namespace norrarix.Measurements.InstrumentFormats
                                     objFJ.Setups.Add(setup);
                                     setup = null;
                                     setup = new SimSetup();
-                                    j = checked(j + 1);
+                                    setupCount = checked(setupCount + 1);
                                     Message?.Invoke("New Setup");
                                 }
                                 else
                                 {
                                     setup = new SimSetup();
-                                    j = checked(j + 1);
+                                    setupCount = checked(setupCount + 1);
                                     Message?.Invoke("New Setup");
                                 }
-                                setup.Name = "Setup:" + j.ToString();
+                                setup.Name = "Setup:" + setupCount.ToString();
                                 setup.StationCode = strData[1].Trim();
-                                u = setup.StationCode;
+                                pointCode = setup.StationCode;
                                 setup.InstrumentHeight_InMeters = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[2]);
                             }
                             else if (string.CompareOrdinal(recordType, "XYZ") == 0)
                             {
                                 //StationCoord
-                                objFJ.KnownPoints.Add(new SimPoint() { Code = u, X = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[1].Trim()), Y = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[2].Trim()), Z = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[3].Trim()) });
+                                objFJ.KnownPoints.Add(new SimPoint() { Code = pointCode, X = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[1].Trim()), Y = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[2].Trim()), Z = Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[3].Trim()) });
                             }
                             else if (string.CompareOrdinal(recordType, "BS") == 0)
                             {
                                 //Backsight
-                                u = strData[1].Trim();
+                                pointCode = strData[1].Trim();
                                 measurement = new SimMeasurement();
-                                measurement.Code = u;
+                                measurement.Code = pointCode;
                                 measurement.TH_InMeters = getLength(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[2])));
                             }
                             else if (string.CompareOrdinal(recordType, "SS") == 0)
                             {
                                 //Fore Sight
-                                u = strData[1].Trim();
+                                pointCode = strData[1].Trim();
                                 measurement = new SimMeasurement();
-                                measurement.Code = u;
+                                measurement.Code = pointCode;
                                 measurement.TH_InMeters = getLength(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.Conversions.ToDouble(strData[2])));
                             }
                             else if (string.CompareOrdinal(recordType, "SD") == 0)
@@ -225,7 +222,7 @@ namespace norrarix.Measurements.InstrumentFormats
                 }
                 catch (Exception)
                 {
-                    ErrorOccuredInFile?.Invoke("Error occured in Line: " + k.ToString());
+                    ErrorOccuredInFile?.Invoke("Error occured in Line: " + lineNumber.ToString());
                     if ((setup != null))
                     {
                         objFJ.Setups.Add(setup);
