@@ -95,7 +95,7 @@ namespace norrarix.Measurements.InstrumentFormats {
 
             ISimSetup setup = default(ISimSetup);
 
-            string curR = "";
+            string referenceCode = "";
 
             int numberOfLines = 0;
             int i = 0;
@@ -152,7 +152,7 @@ namespace norrarix.Measurements.InstrumentFormats {
 						    setup.InstrumentHeight_InMeters = System.Convert.ToDouble(CutLeadingZeros(GetParts(columns[3]).Item2)) / 1000;
                         }
                         else if (CutLeadingZeros(parts.Item2.Trim()) == "RE")
-                            curR = CutLeadingZeros(GetParts(columns[1]).Item2);
+                            referenceCode = CutLeadingZeros(GetParts(columns[1]).Item2);
 					}
 
 					// measurements
@@ -271,8 +271,7 @@ namespace norrarix.Measurements.InstrumentFormats {
 
         private string GetCode(string str) {
             // 11, 41, ....
-            string retVal = str.Substring(0, 2);
-            return retVal;
+            return str.Substring(0, 2);
         }
 
         private Tuple<string, string> GetParts(string str) {
@@ -284,7 +283,6 @@ namespace norrarix.Measurements.InstrumentFormats {
         private string CutLeadingZeros(string str) {
 
             int idx = 0;
-            string retVal;
 
 			int lengthMinus1 = str.Length - 1;
 			for (int i = 0; i <= lengthMinus1; i++)
@@ -296,8 +294,7 @@ namespace norrarix.Measurements.InstrumentFormats {
 				}
 			}
 
-			retVal = str.Substring(idx);
-            return retVal;
+			return str.Substring(idx);
         }
     }
 }

@@ -105,8 +105,8 @@ namespace norrarix.Measurements.InstrumentFormats
                     else
                     {
                         // RECORD IDENTIFIER
-                        var idd = row.Substring(25, 2);
-                        if (idd == "84")
+                        var recordId = row.Substring(25, 2);
+                        if (recordId == "84")
                         {
                             if (objSetup is object)
                             {
@@ -114,19 +114,19 @@ namespace norrarix.Measurements.InstrumentFormats
                                     objFJ.Setups.Add(objSetup);
                                 objSetup = null;
                             }
-                            string intStationCode;
-                            intStationCode = row.Substring(9, 16);
-                            intStationCode = CutTrailingZeros(intStationCode).Trim();
+                            string stationCode;
+                            stationCode = row.Substring(9, 16);
+                            stationCode = CutTrailingZeros(stationCode).Trim();
                             objSetup = new SimSetup
                             {
-                                StationCode = intStationCode
+                                StationCode = stationCode
                             };
                             objSetup.InstrumentHeight_InMeters = Conversions.ToDouble(CutTrailingZeros(row.Substring(105, 16))) / 1000.0d;
                             var objPoint = new SimPoint();
                             objPoint.X = Conversions.ToDouble(CutTrailingZeros(row.Substring(33, 16).Trim())) / 1000.0d;
                             objPoint.Y = Conversions.ToDouble(CutTrailingZeros(row.Substring(57, 16).Trim())) / 1000.0d;
                             objPoint.Z = Conversions.ToDouble(CutTrailingZeros(row.Substring(81, 16).Trim())) / 1000.0d;
-                            objPoint.Code = intStationCode.Trim();
+                            objPoint.Code = stationCode.Trim();
 
                             // Add occupied point
                             if (objFJ.KnownPoints.Any(n => n.Code.ToUpper().Trim() == objPoint.Code.ToUpper().Trim()) == false)
@@ -135,7 +135,7 @@ namespace norrarix.Measurements.InstrumentFormats
                         }
 
                         // TARGET POINTS
-                        else if (idd == "81")
+                        else if (recordId == "81")
                         {
                             var objPoint = new SimPoint();
                             var strPointCode = row.Substring(9, 16);
@@ -148,7 +148,7 @@ namespace norrarix.Measurements.InstrumentFormats
                         }
 
                         // OBSERVATIONS
-                        else if (idd == "21")
+                        else if (recordId == "21")
                         {
                             var objMeas = new SimMeasurement();
                             objMeas.Code = CutTrailingZeros(row.Substring(9, 16)).Trim();

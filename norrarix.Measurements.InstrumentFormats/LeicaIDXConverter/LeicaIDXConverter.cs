@@ -93,9 +93,7 @@ namespace norrarix.Measurements.InstrumentFormats
         }
         private void getCO(string co)
         {
-            List<char> Splitters = new List<char>();
-            Splitters.Add(' ');
-            string[] parts = co.Trim().Split(Splitters.ToArray(), StringSplitOptions.RemoveEmptyEntries);
+            string[] parts = co.Trim().Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
 
             switch (parts[0])
             {
@@ -144,9 +142,7 @@ namespace norrarix.Measurements.InstrumentFormats
         {
             ISimFJ sf = new SimFJ();
 
-            bool gg = System.IO.File.Exists(FullPathFileName);
-
-            if (!gg) return sf;
+            if (!System.IO.File.Exists(FullPathFileName)) return sf;
 
 
             var sr = new System.IO.StreamReader(FullPathFileName);
