@@ -108,7 +108,7 @@ namespace norrarix.Measurements.InstrumentFormats {
             }
         }
         public norrarix.Measurements.SimTrans.ISimFJ Convert(string  FullPathFileName) {
-            int l = 0;
+            int setupCount = 0;
             if (Microsoft.VisualBasic.FileIO.FileSystem.FileExists(FullPathFileName) == false) {
                 return new norrarix.Measurements.SimTrans.SimFJ();
             }
@@ -122,12 +122,12 @@ namespace norrarix.Measurements.InstrumentFormats {
             str.Close();
             string[] arr = data.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
             string[] Fields;
-            int TheFilIndex = 0;
+            int lineNumber = 0;
             try
             {
                 for (int i = 0; i <= arr.Count() - 1; i++)
                 {
-                    TheFilIndex = i + 1;
+                    lineNumber = i + 1;
                     Fields = arr[i].Split(',');
                     Fields[0] = Strings.Replace(Fields[0], "\n", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
 
@@ -164,21 +164,17 @@ namespace norrarix.Measurements.InstrumentFormats {
                                     FJ.Setups.Add(setup);
                                     setup = null;
                                     setup = new norrarix.Measurements.SimTrans.SimSetup();
-                                    l += 1;
-                                    var MessageEvent = this.Message;
-                                    if (MessageEvent != null)
-                                        MessageEvent("New Setup");
+                                    setupCount += 1;
+                                    Message?.Invoke("New Setup");
                                 }
                                 else
                                 {
                                     setup = new norrarix.Measurements.SimTrans.SimSetup();
-                                    l += 1;
-                                    var MessageEvent = this.Message;
-                                    if (MessageEvent != null)
-                                        MessageEvent("New Setup");
+                                    setupCount += 1;
+                                    Message?.Invoke("New Setup");
                                 }
 
-                                setup.Name = "Setup:" + l;
+                                setup.Name = "Setup:" + setupCount;
                                 setup.StationCode = Strings.Trim(Fields[1]);
                                 setup.InstrumentHeight_InMeters = getLength(Strings.Trim(Fields[5]));
                                 break;
@@ -255,9 +251,7 @@ namespace norrarix.Measurements.InstrumentFormats {
                                 meas.HA_InRad = getRad(Strings.Trim(Fields[4]));
                                 meas.VA_InRad = getRad(Strings.Trim(Fields[5]));
                                 setup.Measurements.Add(meas);
-                                var MessageEvent = this.Message;
-                                if (MessageEvent != null)
-                                    MessageEvent("F1 (orientation measurement added.");
+                                Message?.Invoke("F1 (orientation measurement added.");
                                 meas = null;
                                 break;
                             }
@@ -266,9 +260,7 @@ namespace norrarix.Measurements.InstrumentFormats {
             }
             catch (Exception)
             {
-                var ErrorOccuredInFileEvent = this.ErrorOccuredInFile;
-                if (ErrorOccuredInFileEvent != null)
-                    ErrorOccuredInFileEvent("Error occured in Line: " + TheFilIndex);
+                ErrorOccuredInFile?.Invoke("Error occured in Line: " + lineNumber);
                 if ((setup is object))
                 {
                     FJ.Setups.Add(setup);

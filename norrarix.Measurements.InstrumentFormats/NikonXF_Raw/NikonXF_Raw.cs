@@ -87,8 +87,7 @@ namespace norrarix.Measurements.InstrumentFormats
             string[] strs = co.Split(':');
             if ((strs.Length) < 2)
                 return;
-            string mstr = strs[0];
-            switch (mstr) {
+            switch (strs[0]) {
                 case "Instrument":
                     mName = strs[1].Trim();
                     break;
@@ -140,32 +139,30 @@ namespace norrarix.Measurements.InstrumentFormats
             System.IO.StreamReader sr = new System.IO.StreamReader(FullPathFileName);
             string content = sr.ReadToEnd();
             sr.Close();
-            string[] cos = content.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
-            int c = 0;
+            string[] lines = content.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
+            int lineNumber = 0;
             int setupCount = 0;
-            string tempStr = "";
+            string backsightCode = "";
             double SHt = 0;
             double IHt = 0;
             ISimFJ fj = new SimFJ();
             ISimSetup setup = null;
             try {
-                for (int i = 0; i <= cos.Length - 1; i++) {
-                    c = i + 1;
-                    if ((cos[i].Trim() == ""))
+                for (int i = 0; i <= lines.Length - 1; i++) {
+                    lineNumber = i + 1;
+                    if ((lines[i].Trim() == ""))
                         break;
-                    string[] cs = cos[i].Split(',');
-                    cs[0] = cs[0].Replace("\n", "").Substring(0, 2);
-                    switch (cs[0].Trim()) {
+                    string[] fields = lines[i].Split(',');
+                    fields[0] = fields[0].Replace("\n", "").Substring(0, 2);
+                    switch (fields[0].Trim()) {
                         case "--":
                         case "JB":
                             break;
                         case "CO":
-                            ReadCO(cs[1].Trim());
+                            ReadCO(fields[1].Trim());
                             break;
                         case "SP":
-                            ISimPoint sp = readSP(cs);
-                            fj.KnownPoints.Add(sp);
-                            sp = null;
+                            fj.KnownPoints.Add(readSP(fields));
                             break;
                         case "OC":
                             if ((setup != null)) {
@@ -185,34 +182,34 @@ namespace norrarix.Measurements.InstrumentFormats
                             }
                     
                             setup.Name = "Setup:" + setupCount.ToString();
-                            setup.StationCode = text(cs[1]);
+                            setup.StationCode = text(fields[1]);
                             break;
                         case "BK":
-                            tempStr = text(cs[2]);
+                            backsightCode = text(fields[2]);
                             break;
                         case "LS":
-                            IHt = value(cs[1]);
-                            SHt = value(cs[2]);
+                            IHt = value(fields[1]);
+                            SHt = value(fields[2]);
                             setup.InstrumentHeight_InMeters = getLength(IHt.ToString());
                             break;
                         case "OB":
                             ISimMeasurement measurement = new SimMeasurement();
-                            measurement.Code = text(cs[2]);
-                            measurement.HA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(cs[3])));
-                            measurement.VA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(cs[4])));
-                            measurement.SD_InMeters = getLength(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(cs[5])));
-                            measurement.Description = text(cs[6]);
+                            measurement.Code = text(fields[2]);
+                            measurement.HA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(fields[3])));
+                            measurement.VA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(fields[4])));
+                            measurement.SD_InMeters = getLength(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(fields[5])));
+                            measurement.Description = text(fields[6]);
                             measurement.TH_InMeters = getLength(SHt.ToString());
                             setup.Measurements.Add(measurement);
                             measurement = null;
                             break;
                         case "SS":
                             measurement = new SimMeasurement();
-                            measurement.Code = text(cs[2]);
-                            measurement.HA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(cs[3])));
-                            measurement.VA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(cs[4])));
-                            measurement.SD_InMeters = getLength(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(cs[5])));
-                            measurement.Description = text(cs[6]);
+                            measurement.Code = text(fields[2]);
+                            measurement.HA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(fields[3])));
+                            measurement.VA_InRad = getRad(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(fields[4])));
+                            measurement.SD_InMeters = getLength(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(value(fields[5])));
+                            measurement.Description = text(fields[6]);
                             measurement.TH_InMeters = getLength(SHt.ToString());
                             setup.Measurements.Add(measurement);
                             measurement = null;
@@ -225,7 +222,7 @@ namespace norrarix.Measurements.InstrumentFormats
     
             catch (Exception ex) {
                 if ((ErrorOccuredInFile != null))
-                    ErrorOccuredInFile("Error occured in Line: " + c.ToString());
+                    ErrorOccuredInFile("Error occured in Line: " + lineNumber.ToString());
                 if ((setup != null)) {
                     fj.Setups.Add(setup);
                     setup = null;

@@ -146,25 +146,25 @@ namespace norrarix.Measurements.InstrumentFormats
         {
             SimTrans.ISimFJ objSimFj = new SimTrans.SimFJ();
             SimTrans.ISimSetup cSetup = null;
-            int iline = 0;
+            int lineNumber = 0;
             if (!Microsoft.VisualBasic.FileIO.FileSystem.FileExists(FullPathFileName)) return objSimFj;
-            StreamReader rtmp = new StreamReader(FullPathFileName);
-            string ncontent = rtmp.ReadToEnd();
-            rtmp.Close();
-            string[] tmparr;
+            StreamReader reader = new StreamReader(FullPathFileName);
+            string content = reader.ReadToEnd();
+            reader.Close();
+            string[] lines;
             string[] linevalues;
             bool fcopy;
             int stationID = 0;
             string StationCode = "";
             try
             {
-                tmparr = ncontent.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
-                for (int i = 0; i <= tmparr.Length - 1; i++)
+                lines = content.Replace("\r\n", "\n").Replace("\n", "\r\n").Split('\r');
+                for (int i = 0; i <= lines.Length - 1; i++)
                 {
-                    iline = i + 1;
-                    Debug.WriteLine(i + " ----->" + tmparr[i].Trim());
-                    if (tmparr[i].Trim() == "") continue;
-                    linevalues = tmparr[i].Split(',');
+                    lineNumber = i + 1;
+                    Debug.WriteLine(i + " ----->" + lines[i].Trim());
+                    if (lines[i].Trim() == "") continue;
+                    linevalues = lines[i].Split(',');
                     switch (linevalues[0].Trim())
                     {
                         case "CO":
@@ -211,7 +211,7 @@ namespace norrarix.Measurements.InstrumentFormats
             }
             catch (Exception)
             {
-                ErrorOccuredInFile?.Invoke("Error occured in Line: " + iline);
+                ErrorOccuredInFile?.Invoke("Error occured in Line: " + lineNumber);
                 if (cSetup != null) { objSimFj.Setups.Add(cSetup); cSetup = null; }
                 return objSimFj;
             }
