@@ -150,7 +150,7 @@ Public Class SandingARC10_Raw
         Dim asim As New SimFJ
         Dim sim As ISimSetup
         Dim linenr As Integer
-        Dim bg As ISimMeasurement
+        Dim measurement As ISimMeasurement
         ' A missing file gives an empty result with no error event.
         If My.Computer.FileSystem.FileExists(FullPathFileName) = False Then
             Return asim
@@ -163,7 +163,7 @@ Public Class SandingARC10_Raw
         ' pair is removed per line below.
         Dim list As String() = stemp.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf).Split(ChrW(13))
 
-        Dim pg As ISimPoint
+        Dim point As ISimPoint
         Dim s As String()
         Dim counter As Integer = 0
         Try
@@ -186,19 +186,19 @@ Public Class SandingARC10_Raw
                         ReadCO(s(1).Trim)
 
                     Case "UP", "MP", "CC", "RE"
-                        pg = New SimPoint
-                        pg.Code = Trim(s(0))
-                        pg.X = Trim(s(2))
-                        pg.Y = Trim(s(3))
+                        point = New SimPoint
+                        point.Code = Trim(s(0))
+                        point.X = Trim(s(2))
+                        point.Y = Trim(s(3))
                         ' A blank height field is stored as zero.
                         If s(4).Trim = "" Then
-                            pg.Z = 0.0#
+                            point.Z = 0.0#
                         Else
-                            pg.Z = Trim(s(4))
+                            point.Z = Trim(s(4))
                         End If
-                        pg.Description = Trim((s(1)))
-                        asim.KnownPoints.Add(pg)
-                        pg = Nothing
+                        point.Description = Trim((s(1)))
+                        asim.KnownPoints.Add(point)
+                        point = Nothing
                     Case "ST"
                         ' An ST record closes the previous setup before opening the next.
                         ' Setups are numbered from 1, giving "Setup:1", "Setup:2" and so on.
@@ -217,30 +217,30 @@ Public Class SandingARC10_Raw
                         sim.StationCode = Trim((s(0)))
                         sim.InstrumentHeight_InMeters = getLength(Trim(s(2)))
                     Case "BKB"
-                        bg = New SimMeasurement
-                        bg.Code = Trim((s(0)))
-                        bg.Description = Trim(s(1))
-                        bg.TH_InMeters = getLength(Trim(s(2)))
-                        bg.HA_InRad = getRad(Trim(s(3)))
+                        measurement = New SimMeasurement
+                        measurement.Code = Trim((s(0)))
+                        measurement.Description = Trim(s(1))
+                        measurement.TH_InMeters = getLength(Trim(s(2)))
+                        measurement.HA_InRad = getRad(Trim(s(3)))
                         ' A BKB or SS record before any ST has no setup to join, so it throws
                         ' and stops the import.
-                        sim.Measurements.Add(bg)
-                        bg = Nothing
+                        sim.Measurements.Add(measurement)
+                        measurement = Nothing
                     Case "SS"
-                        bg = New SimMeasurement
-                        bg.Code = Trim(s(0))
-                        bg.TH_InMeters = getLength(Trim(s(2)))
+                        measurement = New SimMeasurement
+                        measurement.Code = Trim(s(0))
+                        measurement.TH_InMeters = getLength(Trim(s(2)))
                         If s(7).Trim <> "" Then
-                            bg.SD_InMeters = getLength(Trim(s(7)))
+                            measurement.SD_InMeters = getLength(Trim(s(7)))
                         Else
                             ' When field 7 is blank, -999 is stored in place of a distance.
-                            bg.SD_InMeters = -999.0#
+                            measurement.SD_InMeters = -999.0#
                         End If
-                        bg.HA_InRad = getRad(Trim(s(3)))
-                        bg.VA_InRad = getRad(Trim(s(4)))
-                        bg.Description = Trim(s(1))
-                        sim.Measurements.Add(bg)
-                        bg = Nothing
+                        measurement.HA_InRad = getRad(Trim(s(3)))
+                        measurement.VA_InRad = getRad(Trim(s(4)))
+                        measurement.Description = Trim(s(1))
+                        sim.Measurements.Add(measurement)
+                        measurement = Nothing
 
                 End Select
             Next
