@@ -88,13 +88,13 @@ namespace norrarix.Plugins
     
             var PList = new List<ISimPoint>();
             var Rnd = new Random();
-            var RandomChar = Rnd.Next(int.MinValue, int.MaxValue);
+            var SelectionSetNumber = Rnd.Next(int.MinValue, int.MaxValue);
             dynamic selectionSet;
     
             // Delete existing import selection set
             try
             {
-                selectionSet = ACADdoc.SelectionSets.Item("AQ" + RandomChar);
+                selectionSet = ACADdoc.SelectionSets.Item("AQ" + SelectionSetNumber);
                 selectionSet.Clear();
                 selectionSet.Delete();
             }
@@ -120,12 +120,12 @@ namespace norrarix.Plugins
             }
     
     
-            var i = false;
-            var TagList = input.Split(new List<char>{' '}.ToArray(), StringSplitOptions.RemoveEmptyEntries);
+            var tagFound = false;
+            var TagList = input.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
     
             try
             {
-                selectionSet = ACADdoc.SelectionSets.Add("AQ" + RandomChar);
+                selectionSet = ACADdoc.SelectionSets.Add("AQ" + SelectionSetNumber);
                 selectionSet.SelectONSCREEN();
                 foreach (dynamic ent in selectionSet)
                 {
@@ -133,26 +133,26 @@ namespace norrarix.Plugins
                     {
                         var atts = ent.GetAttributes;
                         var apt = new SimPoint();
-                        i = false;
+                        tagFound = false;
                         for (int j = Information.LBound(atts, 1), loopTo = Information.UBound(atts, 1); j <= loopTo; j++)
                         {
-                            var k = atts[j].TagString;
-                            if (k == TagList[0])
+                            var tag = atts[j].TagString;
+                            if (tag == TagList[0])
                             {
                                 apt.Code = Conversions.ToString(atts[j].TextString);
-                                i = true;
+                                tagFound = true;
                             }
-                            else if (k == TagList[1])
+                            else if (tag == TagList[1])
                             {
                                 apt.Z = Conversions.ToDouble(atts[j].TextString);
-                                i = true;
+                                tagFound = true;
                             }
                         }
     
                         PCord = (double[])ent.insertionPoint;
                         apt.X = PCord[0];
                         apt.Y = PCord[1];
-                        if (i)
+                        if (tagFound)
                             PList.Add(apt);
                         apt = null;
                     }

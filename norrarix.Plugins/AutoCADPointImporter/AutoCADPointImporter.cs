@@ -63,53 +63,45 @@ namespace norrarix.Plugins
 					true
 				}, null, null);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                IPFImport.ErrorOccuredEventHandler errorOccuredEvent = this.ErrorOccured;
-                if (errorOccuredEvent != null)
-                {
-                    errorOccuredEvent("Can not connect to Autocad");
-                }
-                ProjectData.ClearProjectError();
+                this.ErrorOccured?.Invoke("Can not connect to Autocad");
                 return null;
             }
             List<ISimPoint> list = new List<ISimPoint>();
             Random random = new Random();
-            int num = random.Next(-2147483648, 2147483647);
+            int selectionSetNumber = random.Next(int.MinValue, int.MaxValue);
             int pointNumber = 0;
             try
             {
-                object obj = NewLateBinding.LateGet(NewLateBinding.LateGet(ACADdoc, null, "SelectionSets", new object[0], null, null, null), null, "Item", new object[]
+                object selectionSet = NewLateBinding.LateGet(NewLateBinding.LateGet(ACADdoc, null, "SelectionSets", new object[0], null, null, null), null, "Item", new object[]
 				{
-					"AQ" + Conversions.ToString(num)
+					"AQ" + Conversions.ToString(selectionSetNumber)
 				}, null, null, null);
-                NewLateBinding.LateCall(obj, null, "Clear", new object[0], null, null, null, true);
-                NewLateBinding.LateCall(obj, null, "Delete", new object[0], null, null, null, true);
+                NewLateBinding.LateCall(selectionSet, null, "Clear", new object[0], null, null, null, true);
+                NewLateBinding.LateCall(selectionSet, null, "Delete", new object[0], null, null, null, true);
             }
-            catch (Exception ex3)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex3);
-                ProjectData.ClearProjectError();
             }
             try
             {
-                object obj = NewLateBinding.LateGet(NewLateBinding.LateGet(ACADdoc, null, "SelectionSets", new object[0], null, null, null), null, "Add", new object[]
+                object selectionSet = NewLateBinding.LateGet(NewLateBinding.LateGet(ACADdoc, null, "SelectionSets", new object[0], null, null, null), null, "Add", new object[]
 				{
-					"AQ" + Conversions.ToString(num)
+					"AQ" + Conversions.ToString(selectionSetNumber)
 				}, null, null, null);
-                NewLateBinding.LateCall(obj, null, "SelectONSCREEN", new object[0], null, null, null, true);
+                NewLateBinding.LateCall(selectionSet, null, "SelectONSCREEN", new object[0], null, null, null, true);
                 IEnumerator enumerator = null;
                 try
                 {
-                    enumerator = ((IEnumerable)obj).GetEnumerator();
+                    enumerator = ((IEnumerable)selectionSet).GetEnumerator();
                     while (enumerator.MoveNext())
                     {
-                        object obj2 = RuntimeHelpers.GetObjectValue(enumerator.Current);
-                        if (Strings.StrComp(Conversions.ToString(NewLateBinding.LateGet(obj2, null, "objectname", new object[0], null, null, null)), "AcDbPoint", CompareMethod.Text) == 0)
+                        object entity = RuntimeHelpers.GetObjectValue(enumerator.Current);
+                        if (Strings.StrComp(Conversions.ToString(NewLateBinding.LateGet(entity, null, "objectname", new object[0], null, null, null)), "AcDbPoint", CompareMethod.Text) == 0)
                         {
                             pointNumber = checked(pointNumber + 1);
-                            this.PCord = (double[])NewLateBinding.LateGet(obj2, null, "coordinates", new object[0], null, null, null);
+                            this.PCord = (double[])NewLateBinding.LateGet(entity, null, "coordinates", new object[0], null, null, null);
                             SimPoint simPoint = new SimPoint();
                             simPoint.Code = pointNumber.ToString();
                             simPoint.X = this.PCord[0];
@@ -127,15 +119,9 @@ namespace norrarix.Plugins
                     }
                 }
             }
-            catch (Exception ex7)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex7);
-                IPFImport.ErrorOccuredEventHandler errorOccuredEvent = this.ErrorOccured;
-                if (errorOccuredEvent != null)
-                {
-                    errorOccuredEvent("Action Interrupted");
-                }
-                ProjectData.ClearProjectError();
+                this.ErrorOccured?.Invoke("Action Interrupted");
                 return list;
             }
             ACADapp = null;
