@@ -89,14 +89,13 @@ namespace norrarix.Plugins
             }
 
             XDocument xDoc = new XDocument();
-            XDeclaration xDec = new XDeclaration("1.0", "UTF-8", "yes");
-            xDoc.Declaration = xDec;
+            xDoc.Declaration = new XDeclaration("1.0", "UTF-8", "yes");
 
             XElement mKML = new XElement(XName.Get("kml", KmlNamespace));
 
-            mKML.Add(new XAttribute(XName.Get("xmlns", ""), "http://www.opengis.net/kml/2.2"));
+            mKML.Add(new XAttribute(XName.Get("xmlns", ""), KmlNamespace));
             mKML.Add(new XAttribute(XName.Get("gx", "http://www.w3.org/2000/xmlns/"), "http://www.google.com/kml/ext/2.2"));
-            mKML.Add(new XAttribute(XName.Get("kml", "http://www.w3.org/2000/xmlns/"), "http://www.opengis.net/kml/2.2"));
+            mKML.Add(new XAttribute(XName.Get("kml", "http://www.w3.org/2000/xmlns/"), KmlNamespace));
             mKML.Add(new XAttribute(XName.Get("atom", "http://www.w3.org/2000/xmlns/"), "http://www.w3.org/2005/Atom"));
 
             mKML.Add(getDocument(Points, filename));
@@ -115,7 +114,6 @@ namespace norrarix.Plugins
         private XElement getDocument(List<ISimWorldCord> PL, string filename)
         {
             XElement mDocument = new XElement(XName.Get("Document", KmlNamespace));
-            XElement aNode = null;
 
             mDocument.Add(new XElement(XName.Get("name", KmlNamespace), filename)); // Document / name
             mDocument.Add(new XElement(XName.Get("open", KmlNamespace), "1")); // Document / open
@@ -123,14 +121,11 @@ namespace norrarix.Plugins
 
             mDocument.Add(getFolders(PL));
 
-            aNode = mDocument;
-            return aNode;
+            return mDocument;
         }
 
         private XElement getFolders(List<ISimWorldCord> PL)
         {
-            XElement aNode = null;
-
             XElement mFolder = new XElement(XName.Get("Folder", KmlNamespace));
 
             mFolder.Add(new XElement(XName.Get("name", KmlNamespace), "Points")); 
@@ -139,9 +134,8 @@ namespace norrarix.Plugins
             mFolder.Add(new XElement(XName.Get("description", KmlNamespace), "Created by 'KML_ExportLT' plugin"));
 
             mFolder.Add(getPointElements(PL));
-       
-            aNode = mFolder;
-            return aNode;
+
+            return mFolder;
         }
 
 
@@ -157,7 +151,6 @@ namespace norrarix.Plugins
 
         private XElement getSinglePointElement(ISimWorldCord P)
         {
-            XElement aNode = null;
             XElement mPlacemark = new XElement(XName.Get("Placemark", KmlNamespace)); // Document / Folder / Placemark
 
             mPlacemark.Add(new XElement(XName.Get("name", KmlNamespace), P.Code));
@@ -173,8 +166,7 @@ namespace norrarix.Plugins
 
             mPlacemark.Add(mPoint);
 
-            aNode = mPlacemark;
-            return aNode;
+            return mPlacemark;
 
 
 
