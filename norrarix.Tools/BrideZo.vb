@@ -97,16 +97,16 @@ Public Class BrideZo
         Return True
     End Function
     ''' <summary>
-    ''' Values are read from Nam.Current, not from Obj, so L must yield the same items in the same
-    ''' order on both enumerations.
+    ''' Values are read from Enumerator.Current, not from Obj, so L must yield the same items in
+    ''' the same order on both enumerations.
     ''' </summary>
     Public Function Send(Of T As IEnumerable)(ByVal L As T, ByVal firstLine As Integer) As Boolean
         xlApp.Visible = False
         Dim iLine As Integer = firstLine
-        Dim Nam As IEnumerator = L.GetEnumerator
-        ' This first MoveNext puts Nam on the first item; it and the MoveNext at the end of each
-        ' row keep Nam in step with the For Each.
-        Nam.MoveNext()
+        Dim Enumerator As IEnumerator = L.GetEnumerator
+        ' This first MoveNext puts Enumerator on the first item; it and the MoveNext at the end of
+        ' each row keep Enumerator in step with the For Each.
+        Enumerator.MoveNext()
         Try
             For Each Obj As Object In L
                 For Each OCell As CYROVIKCell In DataCells.Cells
@@ -120,7 +120,7 @@ Public Class BrideZo
                     ' expects, e.g. pure red (255,0,0) gives 255.
                     xlSheet.range(Key).Font.color = RGB(OCell.FontColor.R, OCell.FontColor.G, OCell.FontColor.B)
                     xlSheet.range(Key).HorizontalAlignment = OCell.Alignment
-                    Dim oval As Object = CallByName(Nam.Current, OCell.PropertyName, CallType.Get)
+                    Dim oval As Object = CallByName(Enumerator.Current, OCell.PropertyName, CallType.Get)
                     Select Case OCell.ValueType
                         Case ExcelDataSchemaType.OfString
                             xlSheet.RANGE(Key).VALUE = CStr(oval)
@@ -132,7 +132,7 @@ Public Class BrideZo
                     xlSheet.range(Key).NumberFormat = OCell.NumberFormat
                 Next
                 iLine += 1
-                Nam.MoveNext()
+                Enumerator.MoveNext()
 
             Next
         Catch ex As Exception

@@ -3,15 +3,15 @@ Public Class frmDXFProperties
 
     Dim invs() As Char
     Private Sub txtLayer_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtLayerHeight.Validating, txtLayerPoint.Validating, txtLayerDescr.Validating, txtLayerCode.Validating
-        Dim myaseg As System.Windows.Forms.TextBox = sender
+        Dim layerBox As System.Windows.Forms.TextBox = sender
 
         ' Cancelling keeps focus in the box, so an empty or blank layer name cannot be left.
-        If myaseg.Text.Trim = "" Then
+        If layerBox.Text.Trim = "" Then
             e.Cancel = True
             Exit Sub
         Else
             ' Only the trimmed text is checked, but btnGO_Click stores the untrimmed Text.
-            Dim tmpchar As String = myaseg.Text.Trim
+            Dim tmpchar As String = layerBox.Text.Trim
             For Each elchar As Char In invs
                 If tmpchar.IndexOf(elchar) >= 0 Then
                     e.Cancel = True
