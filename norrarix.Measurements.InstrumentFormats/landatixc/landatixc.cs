@@ -130,7 +130,7 @@ namespace norrarix.Measurements.InstrumentFormats
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 ErrorOccuredInFile?.Invoke("Error in line: " + lineNumber);
             }
